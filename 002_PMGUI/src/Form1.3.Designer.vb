@@ -1,0 +1,55 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents RadioButtonExtGateTrig2 As RadioButton
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents ComboBoxRecordStokesDOP As ComboBox
+    Friend WithEvents Label7 As Label
+    Friend WithEvents NumBox_PowerLeftShift As NumericUpDown
+    Friend WithEvents CheckBoxAutoPowerLeftShift As CheckBox
+    Friend WithEvents MenuStrip1 As MenuStrip
+    Friend WithEvents TabPage4 As TabPage
+    Friend WithEvents GroupBoxUserCalibration As GroupBox
+    Friend WithEvents ButtonWriteCalToFlash As Button
+    Friend WithEvents ButtonSaveCalToFile As Button
+    Friend WithEvents ButtonLoadCalFromFile As Button
+    Friend WithEvents RadioButtonExtCalibration As RadioButton
+    Friend WithEvents RadioButtonFactoryCalibration As RadioButton
+    Friend WithEvents HelpToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents AboutToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents Label2 As Label
+    Friend WithEvents Label_CurBlock As Label
+    Friend WithEvents PictureBox3 As PictureBox
+    Friend WithEvents PictureBox1 As PictureBox
+    Friend WithEvents LabelThresKrads As Label
+    Friend WithEvents Label16 As Label
+    Friend WithEvents LabelWarningDelay As Label
+    Friend WithEvents LabelFreqWarning As Label
+    Friend WithEvents LogFileToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ClearLogFileToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents TabPage5 As TabPage
+    Friend WithEvents Button_EPS_Connect As Button
+    Friend WithEvents Button_EPS_Refresh As Button
+    Friend WithEvents ComboBox_EPS_List As ComboBox
+    Friend WithEvents GroupBox_PDL As GroupBox
+    Friend WithEvents Button_Extinction_PDL_Measurement As Button
+    Friend WithEvents Label14 As Label
+    Friend WithEvents GroupBox_Mueller As GroupBox
+    Friend WithEvents Button_Mueller_DUT As Button
+    Friend WithEvents Label17 As Label
+    Friend WithEvents ToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem4 As ToolStripMenuItem
+    Friend WithEvents ComboBoxBinary As ToolStripComboBox
+    Friend WithEvents NonnormalizedSOPSetupToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem6 As ToolStripMenuItem
+    Friend WithEvents ToolStripLogFileDirectory As ToolStripComboBox
+    Friend WithEvents ToolStripTimestamp8 As ToolStripMenuItem
+    Friend WithEvents ToolStripTimestamp As ToolStripComboBox
+    Friend WithEvents Button_SOP_Speed As Button
+    Friend WithEvents GroupBoxPowerEvenctEdge As GroupBox
+    Friend WithEvents RadioButtonPowGateTrigActLow1 As RadioButton
+    Friend WithEvents RadioButtonPowGateTrigActLow0 As RadioButton
+    Friend WithEvents GroupBoxPowerEvenctTrigGat As GroupBox
+    Friend WithEvents RadioButtonPowGateTrig0 As RadioButton
+    Friend WithEvents RadioButtonPowGateTrig1 As RadioButton
+End Class
