@@ -29,29 +29,6 @@ Imports FTD3XXWU_NET.FTD3XX
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private PoincObjectStart As Point
-    Private PoincObjectEnd As Point
-    ''' <summary>
-    ''' Normalized Stokes vectors of PoincObjectStart and PoincObjectEnd, set by MeasObjectSize.
-    ''' </summary>
-    Private StartStokes As Single()
-    Private StopStokes As Single()
-    ''' <summary>
-    ''' Angle in radians between those points on the unit sphere. It is 0 when the left and right
-    ''' scans found nothing.
-    ''' </summary>
-    Private PoincObjectSizeRad As Single
-    Private FileData1PowerDOP As Byte
-    Private FreqString As String
-
-    Public WP As WorkParameters
-
-    Friend WithEvents Label_Samples_Per_Block As System.Windows.Forms.Label
-    Friend WithEvents NumBox_Frequency As System.Windows.Forms.NumericUpDown
-    Friend WithEvents LabelSamplingRate As System.Windows.Forms.Label
-    Friend WithEvents LabelThresKrads As System.Windows.Forms.Label
-    Friend WithEvents LabelWarningDelay As System.Windows.Forms.Label
-    Friend WithEvents LabelFreqWarning As System.Windows.Forms.Label
 
     ''' <summary>
     ''' Finds the first matching pixel from the left, right, top, bottom and along four diagonals.
@@ -381,7 +358,7 @@ foundallpunts:
 #End If
         ' The power bar gets the uW value shifted by 16 bits, the same scaling as the live bars.
         ' The quantity not stored in the file stays 0.
-        SphereFR.PlotBars(New [Single]() {mw * 65536.0, dop, WP.CurrentMemoryParameters.Data2(CType(WP.CurrentMemoryParameters.DataMaxIndex, Integer)), WP.CurrentMemoryParameters.Data3(CType(WP.CurrentMemoryParameters.DataMaxIndex, Integer)), WP.CurrentMemoryParameters.Data4(CType(WP.CurrentMemoryParameters.DataMaxIndex, Integer))})
+        SphereFR.PlotBars(New System.Single() {mw * 65536.0, dop, WP.CurrentMemoryParameters.Data2(CType(WP.CurrentMemoryParameters.DataMaxIndex, Integer)), WP.CurrentMemoryParameters.Data3(CType(WP.CurrentMemoryParameters.DataMaxIndex, Integer)), WP.CurrentMemoryParameters.Data4(CType(WP.CurrentMemoryParameters.DataMaxIndex, Integer))})
         Exit Sub
 
     End Sub
@@ -445,7 +422,7 @@ foundallpunts:
         SphereFR.LabelStokes2Value.Text = SphereFR.LabelStokes2Value.Text.Replace(",", ".")
         SphereFR.LabelStokes3Value.Text = SphereFR.LabelStokes3Value.Text.Replace(",", ".")
 #End If
-        SphereFR.PlotBars(New [Single]() {WP.PowerSin_uW * &H10000, WP.DOP, WP.Stokes(0), WP.Stokes(1), WP.Stokes(2)})
+        SphereFR.PlotBars(New System.Single() {WP.PowerSin_uW * &H10000, WP.DOP, WP.Stokes(0), WP.Stokes(1), WP.Stokes(2)})
 
         Exit Sub
     End Sub

@@ -22,7 +22,7 @@ Partial Public Class Form1
 
     '----- global variables --------
 
-    Private Property BGW As BackgroundWorker = New BackgroundWorker() With {.WorkerReportsProgress = True, .WorkerSupportsCancellation = True}
+    Private WithEvents BGW As BackgroundWorker = New BackgroundWorker() With {.WorkerReportsProgress = True, .WorkerSupportsCancellation = True}
 
     Private DUS_ME As Integer = 25
     Private DUS_ME_Fixed As Boolean = True

@@ -597,6 +597,10 @@ Partial Public Class Form1
     End Sub
 
     Public Class FileParams
+        Public Enum Rec_Mode As Byte
+            noDOP_Power = 0
+            DOP = 1
+        End Enum
         Public MemoryExponent As Integer
         Public Data1PowerDOP As Byte            ' Contains 0 for power and 1 for stokesparameter DOP
         Public PowerLeftShift As Integer

@@ -444,4 +444,27 @@ Partial Public Class Form1
 
     End Class
 
+    ''' <summary>Frame mode of a histogram transfer (PM_COM.ReadHistogram): 1 speed, 2 power.</summary>
+    Public Enum HistType As UShort
+        FREQ_DISTR = 1
+        POT_DISTR = 2
+    End Enum
+
+    ' Number of SOPs in an EPS table (the items of ComboBoxIStates).
+    Public Const ball92 As Integer = 92
+    Public Const ball60 As Integer = 60
+    Public Const ball32 As Integer = 32
+    Public Const dodecahedron As Integer = 20
+    Public Const cubediamond As Integer = 14
+    Public Const cube As Integer = 8
+    Public Const diamond As Integer = 6
+    Public Const tetrahedron As Integer = 4
+    Public Const threestate As Integer = 3
+
+    ' EPS dwell times in 40 ns steps (the items of ComboBoxDwellTime, the pulse lengths of Form1.5.vb).
+    Public Const DWELLTIME_983us As Integer = 24576
+    Public Const DWELLTIME_102us As Integer = 2560
+    Public Const DWELLTIME_10us As Integer = 256
+    Public Const DWELLTIME_1us As Integer = 32
+
 End Class

@@ -7,7 +7,6 @@ Imports PM_GUI.PM_COM.NormalizationCode
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private WithEvents BGW As BackgroundWorker
 
 
     Private Function MeasMuellerBGW(ByVal OptimizeTable As Boolean, ByVal MeasDUT As Boolean, ByVal AVG As Integer, ByVal EnableForm As Boolean, ByRef param As WorkParameters, ByVal CheckAlarm As Boolean, ByVal LuReg As UInt16, ByVal LuCh As UInt16, ByVal PathisDUT As Boolean) As Integer

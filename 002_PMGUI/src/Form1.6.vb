@@ -11,8 +11,6 @@ Imports PM_GUI.FTD3XX_NET
 Partial Public Class Form1
     Inherits Form
 
-    'The property for creating an instance of a background worker
-    Private Property BGW As System.ComponentModel.BackgroundWorker
 
     Private Sub sCalibrateVoltage(ByRef param As WorkParameters)
         Comm.WriteRegister(param.DevPM, 513, 15)

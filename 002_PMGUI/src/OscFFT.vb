@@ -28,7 +28,7 @@ Public Class OscFFT
     ''' Despite the name, this handles Resize and so runs at every size step.
     ''' </summary>
     Private Sub Form1_ResizeEnd(sender As Object, e As EventArgs) Handles MyBase.Resize
-        Dim senderComponent As Control = sender 'the sender object here will contain your form
+        Dim senderComponent As System.Windows.Forms.Control = sender 'the sender object here will contain your form
 
         If Me.WindowState <> FormWindowState.Minimized Then
 

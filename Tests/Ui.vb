@@ -1,0 +1,64 @@
+Imports System.Collections.Concurrent
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs test code on one UI thread, the thread the program's forms (My.Forms default instances)
+''' live on, and pumps its messages while a test waits for the worker.
+''' </summary>
+Public Module Ui
+
+    Private ReadOnly Work As New BlockingCollection(Of Action)
+    Private UiThread As Thread
+
+    Public Sub Run(body As Action)
+        If UiThread Is Nothing Then
+            UiThread = New Thread(Sub()
+                                      For Each a As Action In Work.GetConsumingEnumerable()
+                                          a()
+                                      Next
+                                  End Sub) With {.IsBackground = True}
+            UiThread.SetApartmentState(ApartmentState.STA)
+            UiThread.Start()
+        End If
+        Dim failure As Exception = Nothing
+        Using done As New ManualResetEventSlim()
+            Work.Add(Sub()
+                         Try
+                             body()
+                         Catch ex As Exception
+                             failure = ex
+                         End Try
+                         done.Set()
+                     End Sub)
+            done.Wait()
+        End Using
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
+
+    ''' <summary>Pumps messages until condition holds; fails after timeoutSeconds.</summary>
+    Public Sub WaitFor(condition As Func(Of Boolean), what As String, Optional timeoutSeconds As Integer = 30)
+        Dim until As DateTime = Now.AddSeconds(timeoutSeconds)
+        Do Until condition()
+            If Now > until Then Throw New TimeoutException("Timed out waiting for " & what)
+            Application.DoEvents()
+            Thread.Sleep(5)
+        Loop
+    End Sub
+
+    ''' <summary>The running main form: created by the program's own start (MyApplication) once.</summary>
+    Public Function MainForm() As PM_GUI.Form1
+        Static form As PM_GUI.Form1
+        If form Is Nothing Then
+            Dim appType As Type = GetType(PM_GUI.Form1).Assembly.GetType("PM_GUI.My.MyApplication")
+            Dim app As Object = Activator.CreateInstance(appType)
+            Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+            appType.GetMethod("OnCreateMainForm", flags).Invoke(app, Nothing)
+            form = DirectCast(appType.GetProperty("MainForm", flags).GetValue(app), PM_GUI.Form1)
+            form.Show()
+        End If
+        Return form
+    End Function
+
+End Module
