@@ -1,4 +1,5 @@
 Imports System.Threading
+Imports MathNet.Numerics.LinearAlgebra.Double
 
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
@@ -14,18 +15,262 @@ Partial Public Class Form1
 
         ' Devices
         CheckRefresh(param.DevPM, param.DevList)
+        CheckRefresh(param.DevEPS, param.DevList)
+        CheckRefresh(param.DevLU, param.DevList)
         CheckDisconnect(param.DevPM)
+        CheckDisconnect(param.DevEPS)
+        CheckDisconnect(param.DevLU)
         CheckConnect(param.DevPM)
+        CheckConnect(param.DevEPS)
+        CheckConnect(param.DevLU)
         If param.DevPM.Init Then
             param.DevPM.Init = False
             PM_INIT(param)
             param.DevPM.Init_Finished = True
         End If
+        If param.DevEPS.Init Then
+            param.DevEPS.Init = False
+            param.DevEPS.Init_Finished = True
+        End If
+        If param.DevLU.Init Then
+            param.DevLU.Init = False
+            param.DevLU.Init_Finished = True
+        End If
 
+        If IsConnected(param.DevPM) Then
+            SyncSettings(param)
+            SyncLiveData(param)
+            SyncRequests(param)
+            SyncRecording(param)
+        End If
+
+        If BGW.CancellationPending Then param.BGW_IsCancelled = True
         param.BGW_RunTime = TimeSpan.FromTicks(Now.Ticks - t_start.Ticks)
         ' An idle pass waits a little, so that the worker does not spin.
         If param.BGW_RunTime.TotalMilliseconds < 20 Then Thread.Sleep(20)
         param.BGW_Status = 1
+    End Sub
+
+    Private Function IsConnected(ByRef LocalDev As DeviceParams) As Boolean
+        Return LocalDev.IsConnectedByTCP Or LocalDev.IsConnectedByUDP Or LocalDev.IsConnectedByUSB2 Or LocalDev.IsConnectedByUSB3
+    End Function
+
+    ''' <summary>
+    ''' A screen marks a value to send by adding Flag (2^15, or a low bit for small values). Returns
+    ''' True, and takes the mark off, when the value is marked.
+    ''' </summary>
+    Private Function TakeMarked(ByRef Value As UShort, ByVal Flag As UShort) As Boolean
+        If Value < Flag Then Return False
+        Value = CUShort(Value - Flag)
+        Return True
+    End Function
+
+    ''' <summary>The settings that the screens change, each GUI_/PM_ pair or marked value.</summary>
+    Private Sub SyncSettings(ByRef param As WorkParameters)
+        SyncReg(param, param.GUI_ATE, param.PM_ATE, RegATE, &HFFFFUS)
+        SyncReg(param, param.GUI_Memory_Exponent, param.PM_Memory_Exponent, RegMemoryExponent, &HFFUS)
+        SyncReg(param, param.GUI_Normierung, param.PM_Normierung, PM_COM.RegNormierung, 3)
+        SyncReg(param, param.GUI_FreqSel, param.PM_FreqSel, RegOptFrequency, &HFFFFUS)
+        If param.BandsAvailable > 1 Then SyncReg(param, param.GUI_BandSel, param.PM_BandSel, 578, 3)
+        SyncReg(param, param.GUI_ExtCalibration, param.PM_ExtCalibration, RegUseExtCal, 1)
+        SyncReg(param, param.GUI_FanSetpoint, param.PM_FanSetpoint, RegFanSetpoint, &HFFFFUS)
+        SyncReg(param, param.GUI_HeatSetpoint, param.PM_HeatSetpoint, RegHeatSetpoint, &HFFFFUS)
+        SyncReg(param, param.GUI_HeatEnable, param.PM_HeatEnable, RegHeatEnable, &HFFFFUS)
+        If param.PowerExtraATE Then SyncReg(param, param.GUI_PowerExtraATE, param.PM_PowerExtraATE, 704, 31)
+
+        ' Trigger / gating (604), bits as PM_INIT() takes them apart.
+        Dim GUI_Gating As Integer = param.GUI_IntGateTrigEnable + 4 * param.GUI_IntGateTrigActiveLow + 8 * param.GUI_ExtGateTrigEnable + 32 * param.GUI_ExtGateTrigActiveLow + 64 * param.GUI_PowGateTrigEnable + 256 * param.GUI_PowGateTrigActiveLow + 32768 * param.GUI_InclDispToGating
+        Dim PM_Gating As Integer = param.PM_IntGateTrigEnable + 4 * param.PM_IntGateTrigActiveLow + 8 * param.PM_ExtGateTrigEnable + 32 * param.PM_ExtGateTrigActiveLow + 64 * param.PM_PowGateTrigEnable + 256 * param.PM_PowGateTrigActiveLow + 32768 * param.PM_InclDispToGating
+        If GUI_Gating <> PM_Gating Then
+            Comm.WriteRegister(param.DevPM, RegGateTrigIntExt, CUShort(GUI_Gating))
+            param.TrigStatus = CUShort(GUI_Gating)
+            param.PM_IntGateTrigEnable = param.GUI_IntGateTrigEnable
+            param.PM_IntGateTrigActiveLow = param.GUI_IntGateTrigActiveLow
+            param.PM_ExtGateTrigEnable = param.GUI_ExtGateTrigEnable
+            param.PM_ExtGateTrigActiveLow = param.GUI_ExtGateTrigActiveLow
+            param.PM_PowGateTrigEnable = param.GUI_PowGateTrigEnable
+            param.PM_PowGateTrigActiveLow = param.GUI_PowGateTrigActiveLow
+            param.PM_InclDispToGating = param.GUI_InclDispToGating
+        End If
+
+        ' SOP trigger threshold (603) and delayed reference (598), as PM_INIT(param) reads them.
+        If param.PM_SOPTrigger_Threshold_Set Then
+            param.PM_SOPTrigger_Threshold_Set = False
+            Comm.WriteRegister(param.DevPM, RegTriggerThreshold, param.PM_SOPTrigger_Threshold)
+            Comm.WriteRegister(param.DevPM, RegTriggerRefSopDelayed, CUShort(param.GUI_Reference_Use_Intern + 2 * (param.GUI_Reference_Intern_Tau - 1) + 128 * param.GUI_Reference_Intern_ClkExp))
+        End If
+
+        If TakeMarked(param.PowerRef, &H8000US) Then Comm.WriteRegister(param.DevPM, RegPowTriggerRef, param.PowerRef)
+        If TakeMarked(param.PowerThresh, &H8000US) Then Comm.WriteRegister(param.DevPM, RegPowTriggerThres, param.PowerThresh)
+        If TakeMarked(param.PowerReference, &H8000US) Then Comm.SetNonNormPowerRef(param.DevPM, param.PowerReference)
+        Dim TauMarked As Boolean = TakeMarked(param.RecPar.BNCDelayTau, &H8000US)
+        If TakeMarked(param.RecPar.BNCDelayClkExp, &H8000US) Or TauMarked Then
+            Comm.WriteRegister(param.DevPM, 739, CUShort(param.RecPar.BNCDelayClkExp * 512 + param.RecPar.BNCDelayTau))
+        End If
+        If TakeMarked(param.PM_AutoAverage, 4) Then Comm.WriteRegister(param.DevPM, 732, param.PM_AutoAverage)
+        If TakeMarked(param.PM_PreTriggerRatio, 4) Then Comm.WriteRegister(param.DevPM, 713, param.PM_PreTriggerRatio)
+        If TakeMarked(param.S3Inv, 2) Then
+            Comm.ReadRegister(param.DevPM, 557, DummyUShort)
+            Comm.WriteRegister(param.DevPM, 557, CUShort((DummyUShort And &HFFFEUS) Or param.S3Inv))
+        End If
+        If TakeMarked(param.MeasStokesDOP, 2) Then
+            Comm.ReadRegister(param.DevPM, RegSdramPowerDop, DummyUShort)
+            Comm.WriteRegister(param.DevPM, RegSdramPowerDop, CUShort((DummyUShort And &HFFFDUS) Or 2 * param.MeasStokesDOP))
+        End If
+        If param.PM_PowTrigger_TransFact_Enable Then
+            param.PM_PowTrigger_TransFact_Enable = False
+            Comm.WriteRegister(param.DevPM, RegPowTransFact, param.PM_PowTrigger_TransFact)
+        End If
+        If param.SensitiveModeSet Then
+            param.SensitiveModeSet = False
+            Comm.setsensmode(param.DevPM, param.SensitiveModeEn)
+        End If
+        param.SensivityModeEnabled = param.SensitiveModeEn <> SensModeEN.OFF
+        If param.PM_SetSwitches > 0 Then
+            Dim Switches As UShort = CUShort(param.PM_SetSwitches And 7)
+            param.PM_SetSwitches = 0
+            SetSwitchStatus(param, Switches)
+        End If
+        If param.DeMod.UpdateValues Then
+            param.DeMod.UpdateValues = False
+            Comm.WriteRegister(param.DevPM, 611, CUShort(param.DeMod.ModulationEnable * 32768 + param.DeMod.ModulationStrength * 1024 + param.DeMod.ModulationFrequency))
+            Comm.WriteRegister(param.DevPM, 610, param.DeMod.ModulationDelay)
+            param.DeMod.UpdatValues_Finish = True
+        End If
+    End Sub
+
+    ''' <summary>Live values, sphere blocks and the state of the device.</summary>
+    Private Sub SyncLiveData(ByRef param As WorkParameters)
+        If (param.SDRAMActive Mod 2) = 1 Then
+            SyncBarsFrMemory(param)
+        Else
+            SyncBarsFr(param)
+        End If
+        If param.ShowSphereFr Then
+            If param.UpdateAllBloks Then
+                param.UpdateAllBloks = False
+                param.UpdatedBlocks = &H1FFFFFFUI
+            End If
+            For Block As Integer = 0 To 24
+                If (param.UpdatedBlocks And (1UI << Block)) > 0 Then Comm.ReadRegisterFr(param.DevPM, CUShort(Block), param.SphereData(Block))
+            Next
+        End If
+        If param.NewG Then
+            param.NewG = False
+            SetNewG(param)
+            param.NewG_Finished = True
+        End If
+        CheckRecal(param)
+
+        Comm.ReadRegister(param.DevPM, RegBoardTemperature, DummyUShort)
+        ' Degrees in steps of 1/16, as the heater setpoint (943) is written.
+        param.PM_CurrentTemperature = DummyUShort / 16.0
+        Comm.ReadRegister(param.DevPM, RegTriggerSignal, param.PM_CurrentTriggerSignal)
+        Comm.ReadRegister(param.DevPM, RegMinExtrFreq, param.PM_MinFreq)
+        Comm.ReadRegister(param.DevPM, RegMinExtrFreq + 1US, param.PM_MaxFreq)
+
+        UpdateSpeedDistribution(param)
+        UpdatePowerDistribution(param)
+    End Sub
+
+    ''' <summary>Set SOP references, power target, calibration.</summary>
+    Private Sub SyncRequests(ByRef param As WorkParameters)
+        If param.PM_SOPTrigger_SetCurrSOP Or param.PM_SOPTrigger_SetOppoSOP Then
+            Dim Sign As Single = If(param.PM_SOPTrigger_SetOppoSOP, -1.0F, 1.0F)
+            param.PM_SOPTrigger_SetCurrSOP = False
+            param.PM_SOPTrigger_SetOppoSOP = False
+            Dim Norm As Single = 0
+            For i As Integer = 0 To 2
+                Comm.ReadRegister(param.DevPM, CUShort(RegCurrentSOP_S1 + i), DummyUShort)
+                param.PM_SOPTrigger_SOPReference(i) = Sign * CSng((DummyUShort - 32768.0) / 32768.0)
+                Norm += param.PM_SOPTrigger_SOPReference(i) ^ 2
+            Next
+            For i As Integer = 0 To 2
+                If Norm > 0 Then param.PM_SOPTrigger_SOPReference(i) /= CSng(Math.Sqrt(Norm))
+            Next
+            param.PM_SOPTrigger_SetReference = True
+        End If
+        If param.PM_SOPTrigger_SetReference Then
+            param.PM_SOPTrigger_SetReference = False
+            For i As Integer = 0 To 2
+                param.GUI_ReferenceSOP(i) = CUShort(Math.Max(0, Math.Min(65535, Math.Round(param.PM_SOPTrigger_SOPReference(i) * 32768.0 + 32768.0))))
+                Comm.WriteRegister(param.DevPM, CUShort(RegTriggerRefSOP_S1 + i), param.GUI_ReferenceSOP(i))
+            Next
+            param.PM_SOPTrigger_SetCurrSOP_Finish = True
+        End If
+        If param.PM_PowTrigger_Set_Current_Pow Then
+            param.PM_PowTrigger_Set_Current_Pow = False
+            Comm.ReadRegister(param.DevPM, RegCurrentPowerInuW, param.PM_PowTrigger_Power)
+            param.PM_PowTrigger_Set_Current_Pow_Finish = True
+        End If
+
+        If param.Cal.ResetDarkCurrent Then
+            param.Cal.ResetDarkCurrent = False
+            ResetDarkCurrent(param)
+            param.DevTest.EnableUI = True
+        End If
+        If param.Cal.SaveCalToFile Then
+            param.Cal.SaveCalToFile = False
+            SaveCalToFile(param)
+            param.DevTest.EnableUI = True
+        End If
+        If param.Cal.LoadCalFromFile Then
+            param.Cal.LoadCalFromFile = False
+            LoadCalFromFile(param)
+            param.DevTest.EnableUI = True
+        End If
+        If param.Cal.CopyCalFromFactory Then
+            param.Cal.CopyCalFromFactory = False
+            ' The factory matrix of the selected frequency, scaled by 2^16 as PM_COM.GetMMinv reads it.
+            Dim Factory As New DenseMatrix(4, 4)
+            Comm.ReadMatrix(param.DevPM, Factory, &H6E)
+            SetUserCalMatrix(param, Factory, 16)
+        End If
+    End Sub
+
+    ''' <summary>Recording into the device memory, its status, and the memory transfers.</summary>
+    Private Sub SyncRecording(ByRef param As WorkParameters)
+        If param.RecPar.MeasActivate > 0 Then
+            Dim Trigger As UShort = param.RecPar.MeasActivate
+            param.RecPar.MeasActivate = 0
+            Comm.WriteRegister(param.DevPM, 714, param.RecPar.DUS_threshold)
+            Comm.WriteRegister(param.DevPM, 716, param.RecPar.DUS_MinATE)
+            Comm.SetMemoryPowerLeftShift(param.DevPM, param.RecPar.MemoryPowerLeftShift)
+            Comm.WriteRegister(param.DevPM, RegSDRAMTrigger, Trigger)
+        End If
+        If param.RecPar.MeasCancel Then
+            param.RecPar.MeasCancel = False
+            Comm.WriteRegister(param.DevPM, RegSDRAMTrigger, 0)
+        End If
+
+        Comm.ReadRegister(param.DevPM, RegSDRAMTrigger, param.SDRAMActive)
+        Comm.ReadRegister(param.DevPM, RegCurBlock, param.CurBlock_New)
+        Comm.ReadRegister(param.DevPM, CUShort(RegSDRAMCurrAddr), DummyUShort)
+        param.PM_CurAddr = DummyUShort
+        Comm.ReadRegister(param.DevPM, CUShort(RegSDRAMCurrAddr + 1), DummyUShort)
+        param.PM_CurAddr += CUInt(DummyUShort) << 16
+
+        If param.OscLoadData Then
+            param.OscLoadData = False
+            Daten_laden_ts(param)
+            param.OscLoadDataFinished = True
+        End If
+        If param.CurrentMemoryParameters.OscSaveData Then
+            param.CurrentMemoryParameters.OscSaveData = False
+            SaveData_BGW(param.CurrentMemoryParameters)
+            param.CurrentMemoryParameters.LastSavedIndex = param.CurrentMemoryParameters.DataMaxIndex
+            param.FilesSaved += 1
+        End If
+        If param.OscLoadSweepData Then
+            param.OscLoadSweepData = False
+            Daten_laden_ts(param)
+            param.OscLoadSweepDataFinished = True
+        End If
+        If param.OscLoadSweepDataTriggered Then
+            param.OscLoadSweepDataTriggered = False
+            Daten_laden_ts(param)
+            param.OscLoadSweepDataTriggeredFinished = True
+        End If
     End Sub
 
 End Class

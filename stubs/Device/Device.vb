@@ -154,34 +154,47 @@ Public Class Device
         Return bytes
     End Function
 
+    Private Listener As TcpListener
+    Private Client As TcpClient
+
     ''' <summary>Accepts one connection at a time on ip:5025, the next when one closes, until stopped.</summary>
     Public Sub Listen(ip As String)
-        Dim listener As New TcpListener(IPAddress.Parse(ip), Port)
-        listener.Start()
+        Listener = New TcpListener(IPAddress.Parse(ip), Port)
+        Listener.Start()
         Log.WriteLine("listening on {0}:{1}", ip, Port)
         Do
-            Using client As TcpClient = listener.AcceptTcpClient()
-                client.NoDelay = True
-                Log.WriteLine("connected")
-                Dim stream As NetworkStream = client.GetStream()
-                Dim buffer(65535) As Byte
-                Dim length As Integer = 0
-                Try
-                    Do
-                        Dim n As Integer = stream.Read(buffer, length, buffer.Length - length)
-                        If n = 0 Then Exit Do
-                        length += n
-                        Dim consumed As Integer
-                        Dim reply As Byte() = Serve(buffer, length, consumed)
-                        Array.Copy(buffer, consumed, buffer, 0, length - consumed)
-                        length -= consumed
-                        If reply.Length > 0 Then stream.Write(reply, 0, reply.Length)
-                    Loop
-                Catch ex As IOException
-                End Try
-                Log.WriteLine("disconnected")
-            End Using
+            Try
+                Client = Listener.AcceptTcpClient()
+            Catch ex As Exception When TypeOf ex Is SocketException Or TypeOf ex Is InvalidOperationException
+                Exit Do
+            End Try
+            Client.NoDelay = True
+            Log.WriteLine("connected")
+            Dim stream As NetworkStream = Client.GetStream()
+            Dim buffer(65535) As Byte
+            Dim length As Integer = 0
+            Try
+                Do
+                    Dim n As Integer = stream.Read(buffer, length, buffer.Length - length)
+                    If n = 0 Then Exit Do
+                    length += n
+                    Dim consumed As Integer
+                    Dim reply As Byte() = Serve(buffer, length, consumed)
+                    Array.Copy(buffer, consumed, buffer, 0, length - consumed)
+                    length -= consumed
+                    If reply.Length > 0 Then stream.Write(reply, 0, reply.Length)
+                Loop
+            Catch ex As Exception When TypeOf ex Is IOException Or TypeOf ex Is ObjectDisposedException
+            End Try
+            Client.Close()
+            Log.WriteLine("disconnected")
         Loop
+    End Sub
+
+    ''' <summary>Stops listening and closes the open connection.</summary>
+    Public Sub [Stop]()
+        Listener.Stop()
+        If Client IsNot Nothing Then Client.Close()
     End Sub
 
     Public Shared Sub Main(args As String())
