@@ -37,14 +37,39 @@ Public Module Ui
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
+    ''' <summary>The texts of the message boxes the program showed, in order; each was answered with OK.</summary>
+    Public ReadOnly MessageBoxes As New List(Of String)
+
+    ''' <summary>Answers every message box the program shows, on whichever thread, with OK.</summary>
+    Private Sub AnswerMessageBoxes()
+        Do
+            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                If f.GetType().Name = "MessageBoxForm" AndAlso f.IsHandleCreated AndAlso f.Tag Is Nothing Then
+                    f.Tag = "answered"
+                    Dim text As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                    SyncLock MessageBoxes
+                        MessageBoxes.Add(CStr(text.GetValue(f)))
+                    End SyncLock
+                    f.BeginInvoke(Sub() f.DialogResult = DialogResult.OK)
+                End If
+            Next
+            Thread.Sleep(20)
+        Loop
+    End Sub
+
     ''' <summary>Pumps messages until condition holds; fails after timeoutSeconds.</summary>
     Public Sub WaitFor(condition As Func(Of Boolean), what As String, Optional timeoutSeconds As Integer = 30)
         Dim until As DateTime = Now.AddSeconds(timeoutSeconds)
         Do Until condition()
-            If Now > until Then Throw New TimeoutException("Timed out waiting for " & what)
+            If Now > until Then Throw New TimeoutException("Timed out waiting for " & what & "; message boxes: " & String.Join(" | ", MessageBoxes))
             Application.DoEvents()
             Thread.Sleep(5)
         Loop
+    End Sub
+
+    ''' <summary>Clicks a control as a user does, also on a tab page that is not in front.</summary>
+    Public Sub Click(control As Control)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, {EventArgs.Empty})
     End Sub
 
     ''' <summary>The running main form: created by the program's own start (MyApplication) once.</summary>
@@ -57,6 +82,7 @@ Public Module Ui
             appType.GetMethod("OnCreateMainForm", flags).Invoke(app, Nothing)
             form = DirectCast(appType.GetProperty("MainForm", flags).GetValue(app), PM_GUI.Form1)
             form.Show()
+            Call New Thread(AddressOf AnswerMessageBoxes) With {.IsBackground = True}.Start()
         End If
         Return form
     End Function

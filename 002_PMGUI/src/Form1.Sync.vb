@@ -23,10 +23,14 @@ Partial Public Class Form1
         CheckConnect(param.DevPM)
         CheckConnect(param.DevEPS)
         CheckConnect(param.DevLU)
+        ' The settings are synchronized from the pass after PM_INIT, once the screens hold the
+        ' values read from the device.
         If param.DevPM.Init Then
             param.DevPM.Init = False
             PM_INIT(param)
             param.DevPM.Init_Finished = True
+        ElseIf IsConnected(param.DevPM) Then
+            SyncSettings(param)
         End If
         If param.DevEPS.Init Then
             param.DevEPS.Init = False
@@ -38,7 +42,6 @@ Partial Public Class Form1
         End If
 
         If IsConnected(param.DevPM) Then
-            SyncSettings(param)
             SyncLiveData(param)
             SyncRequests(param)
             SyncRecording(param)
