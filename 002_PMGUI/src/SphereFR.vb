@@ -44,12 +44,27 @@ Public Class SphereFR
         DisplayUpdate()
     End Sub
 
-    ''' <summary>Shows output with overlay on top.</summary>
+    ''' <summary>
+    ''' Shows output with the opaque pixels of overlay on top. Both are combined from their pixel
+    ''' rows, the way Form1 writes them.
+    ''' </summary>
     Public Sub DisplayUpdate()
-        Dim shown As New Bitmap(output)
-        Using g As Graphics = Graphics.FromImage(shown)
-            g.DrawImage(overlay, 0, 0)
-        End Using
+        Dim rect As New Rectangle(0, 0, output.Width, output.Height)
+        Dim shown As New Bitmap(output.Width, output.Height, PixelFormat.Format32bppArgb)
+        Dim src As BitmapData = output.LockBits(rect, ImageLockMode.ReadOnly, PixelFormat.Format32bppArgb)
+        Dim top As BitmapData = overlay.LockBits(rect, ImageLockMode.ReadOnly, PixelFormat.Format32bppArgb)
+        Dim dst As BitmapData = shown.LockBits(rect, ImageLockMode.WriteOnly, PixelFormat.Format32bppArgb)
+        Dim pixels(src.Stride * rect.Height - 1) As Byte
+        Dim marks(pixels.Length - 1) As Byte
+        Runtime.InteropServices.Marshal.Copy(src.Scan0, pixels, 0, pixels.Length)
+        Runtime.InteropServices.Marshal.Copy(top.Scan0, marks, 0, marks.Length)
+        For i As Integer = 0 To pixels.Length - 4 Step 4
+            If marks(i + 3) > 0 Then Array.Copy(marks, i, pixels, i, 4)
+        Next
+        Runtime.InteropServices.Marshal.Copy(pixels, 0, dst.Scan0, pixels.Length)
+        shown.UnlockBits(dst)
+        overlay.UnlockBits(top)
+        output.UnlockBits(src)
         Dim old As Image = PictureBoxSphere.Image
         PictureBoxSphere.Image = shown
         If old IsNot Nothing Then old.Dispose()
