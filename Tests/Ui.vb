@@ -40,17 +40,34 @@ Public Module Ui
     ''' <summary>The texts of the message boxes the program showed, in order; each was answered with OK.</summary>
     Public ReadOnly MessageBoxes As New List(Of String)
 
-    ''' <summary>Answers every message box the program shows, on whichever thread, with OK.</summary>
-    Private Sub AnswerMessageBoxes()
+    ''' <summary>File names to answer the program's next file dialogs with, in order.</summary>
+    Public ReadOnly FileDialogAnswers As New Queue(Of String)
+
+    ''' <summary>
+    ''' Answers every message box the program shows, on whichever thread, with OK, and every file
+    ''' dialog with the next of FileDialogAnswers.
+    ''' </summary>
+    Private Sub AnswerDialogs()
+        Const Hidden As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
         Do
             For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-                If f.GetType().Name = "MessageBoxForm" AndAlso f.IsHandleCreated AndAlso f.Tag Is Nothing Then
+                If Not f.IsHandleCreated OrElse f.Tag IsNot Nothing Then Continue For
+                If f.GetType().Name = "MessageBoxForm" Then
                     f.Tag = "answered"
-                    Dim text As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                     SyncLock MessageBoxes
-                        MessageBoxes.Add(CStr(text.GetValue(f)))
+                        MessageBoxes.Add(CStr(f.GetType().GetField("msgbox_text", Hidden).GetValue(f)))
                     End SyncLock
                     f.BeginInvoke(Sub() f.DialogResult = DialogResult.OK)
+                ElseIf f.GetType().Name = "DialogForm" AndAlso FileDialogAnswers.Count > 0 Then
+                    f.Tag = "answered"
+                    Dim dialog As Object = f.GetType().GetField("owner", Hidden).GetValue(f)
+                    Dim name As ComboBox = CType(GetType(FileDialog).GetField("fileNameComboBox", Hidden).GetValue(dialog), ComboBox)
+                    Dim ok As Button = CType(GetType(FileDialog).GetField("openSaveButton", Hidden).GetValue(dialog), Button)
+                    Dim answer As String = FileDialogAnswers.Dequeue()
+                    f.BeginInvoke(Sub()
+                                      name.Text = answer
+                                      ok.PerformClick()
+                                  End Sub)
                 End If
             Next
             Thread.Sleep(20)
@@ -82,7 +99,7 @@ Public Module Ui
             appType.GetMethod("OnCreateMainForm", flags).Invoke(app, Nothing)
             form = DirectCast(appType.GetProperty("MainForm", flags).GetValue(app), PM_GUI.Form1)
             form.Show()
-            Call New Thread(AddressOf AnswerMessageBoxes) With {.IsBackground = True}.Start()
+            Call New Thread(AddressOf AnswerDialogs) With {.IsBackground = True}.Start()
         End If
         Return form
     End Function
