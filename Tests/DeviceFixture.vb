@@ -13,7 +13,11 @@ Public Class DeviceRunner
     Private ReadOnly Listener As Thread
 
     Public Sub New(ip As String, seed As String)
-        Device = New DeviceStandIn.Device(seed.Split({vbLf}, StringSplitOptions.None), TextWriter.Synchronized(Log))
+        Me.New(ip, seed.Split({vbLf}, StringSplitOptions.None))
+    End Sub
+
+    Public Sub New(ip As String, seedLines As String())
+        Device = New DeviceStandIn.Device(seedLines, TextWriter.Synchronized(Log))
         Listener = New Thread(Sub() Device.Listen(ip)) With {.IsBackground = True}
         Listener.Start()
         Dim until As DateTime = Now.AddSeconds(5)
