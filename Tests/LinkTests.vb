@@ -27,10 +27,10 @@ Public Class LinkTests
     Public Sub LanLinkReachesTheDeviceStandIn()
         Dim seedFile As String = Path.GetTempFileName()
         File.WriteAllLines(seedFile, Seed)
-        Using device As New DeviceRunner("127.0.0.1", File.ReadAllLines(seedFile))
+        Using device As New DeviceRunner("127.0.0.27", File.ReadAllLines(seedFile))
             Ui.Run(Sub()
                        Dim comm As New PM_GUI.PM_COM
-                       Dim dev As New PM_GUI.Form1.DeviceParams With {.LastDeviceIP = "127.0.0.1", .LastDeviceDescr = "PM"}
+                       Dim dev As New PM_GUI.Form1.DeviceParams With {.LastDeviceIP = "127.0.0.27", .LastDeviceDescr = "PM"}
                        Assert.True(comm.LAN_Connect(dev) > 0)
                        Assert.True(dev.IsConnectedByTCP)
                        Assert.Equal("PM1000link", dev.LastDeviceDescr)

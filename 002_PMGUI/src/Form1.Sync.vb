@@ -45,6 +45,7 @@ Partial Public Class Form1
             SyncLiveData(param)
             SyncRequests(param)
             SyncRecording(param)
+            If IsConnected(param.DevEPS) Then SyncMeasurements(param)
         End If
 
         If BGW.CancellationPending Then param.BGW_IsCancelled = True
@@ -273,6 +274,38 @@ Partial Public Class Form1
             param.OscLoadSweepDataTriggered = False
             Daten_laden_ts(param)
             param.OscLoadSweepDataTriggeredFinished = True
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The measurement sequences with the EPS (and the LU): each ends with its Finished flag when
+    ''' it succeeded, and gives the screens back (EnableUI) either way.
+    ''' </summary>
+    Private Sub SyncMeasurements(ByRef param As WorkParameters)
+        If param.DevTest.GenerateTable Then
+            param.DevTest.GenerateTable = False
+            If MeasMuellerBGW(True, False, 1, True, param, False, 0, 0, False) >= 0 Then param.DevTest.GenerateTableFinished = True
+            param.DevTest.EnableUI = True
+        End If
+        If param.DevTest.MeasREF Then
+            param.DevTest.MeasREF = False
+            If MeasMuellerBGW(False, False, 1, True, param, True, 0, 0, False) >= 0 Then param.DevTest.MeasREFFinished = True
+            param.DevTest.EnableUI = True
+        End If
+        If param.DevTest.MeasDUT Then
+            param.DevTest.MeasDUT = False
+            If MeasMuellerBGW(False, True, 1, True, param, True, 0, 0, False) >= 0 Then param.DevTest.MeasDUTFinished = True
+            param.DevTest.EnableUI = True
+        End If
+        If param.DevTest.MeasExtinction Then
+            param.DevTest.MeasExtinction = False
+            If PDL_Extinction_messen(param) > 0 Then param.DevTest.MeasExtinctionFinished = True
+            param.DevTest.EnableUI = True
+        End If
+        If param.DevTest.SweepLU1000Start And IsConnected(param.DevLU) Then
+            param.DevTest.SweepLU1000Start = False
+            If SweepLU1000Func(param) >= 0 Then param.DevTest.SweepLU1000Finished = True
+            param.DevTest.EnableUI = True
         End If
     End Sub
 

@@ -160,7 +160,6 @@ Public Class Device
     ''' <summary>Accepts one connection at a time on ip:5025, the next when one closes, until stopped.</summary>
     Public Sub Listen(ip As String)
         Listener = New TcpListener(IPAddress.Parse(ip), Port)
-        Listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
         Listener.Start()
         Log.WriteLine("listening on {0}:{1}", ip, Port)
         Do

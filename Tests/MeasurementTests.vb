@@ -1,0 +1,49 @@
+''' <summary>The measurement sequences with the polarization synthesizer (EPS) stand-in.</summary>
+Public Class MeasurementTests
+    Implements IClassFixture(Of ConnectedPm)
+
+    Private ReadOnly Pm As ConnectedPm
+
+    Public Sub New(pm As ConnectedPm)
+        Me.Pm = pm
+        ' The 14 output states of a table: power 30000, Stokes vectors spread over the sphere.
+        For k As Integer = 0 To 13
+            Dim theta As Double = Math.Acos(1 - 2 * (k + 0.5) / 14)
+            Dim phi As Double = k * Math.PI * (3 - Math.Sqrt(5))
+            Dim s As Double() = {Math.Sin(theta) * Math.Cos(phi), Math.Sin(theta) * Math.Sin(phi), Math.Cos(theta)}
+            pm.Dev.Device.Samples(CUInt(k)) = {30000US, CUShort(32768 + 16384 * s(0)), CUShort(32768 + 16384 * s(1)), CUShort(32768 + 16384 * s(2))}
+        Next
+    End Sub
+
+    Private Sub ConnectEps(form As PM_GUI.Form1)
+        form.ComboBox_EPS_List.Text = "127.0.0.26"
+        Ui.Click(form.Button_EPS_Connect)
+        Ui.WaitFor(Function() form.Button_EPS_Connect.Text = "Disconnect", "the EPS connection")
+    End Sub
+
+    <Fact>
+    Public Sub MuellerMatrixOfAnIdenticalDutIsTheIdentity()
+        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
+            Ui.Run(Sub()
+                       Dim form = Pm.Form
+                       ConnectEps(form)
+                       ' The device ends each table measurement at once (584 bit 0 clear).
+                       Pm.Dev.Device.Status(584) = 0
+                       Ui.Click(form.Button_Mueller_GEN)
+                       Ui.WaitFor(Function() form.Button_Mueller_REF.Enabled And form.TabControl.Enabled, "the table", 120)
+                       Ui.Click(form.Button_Mueller_REF)
+                       Ui.WaitFor(Function() form.Button_Mueller_DUT.Enabled And form.TabControl.Enabled, "the reference")
+                       Ui.Click(form.Button_Mueller_DUT)
+                       Dim result = PM_GUI.My.MyProject.Forms.ResultForm
+                       Ui.WaitFor(Function() result.Visible, "the result")
+                       Assert.Contains("Mean Loss: 0.0000 dB", result.RichTextBox1.Text.Replace("-0.0000", "0.0000"))
+                       Assert.Contains("PDL:       0.0000 dB", result.RichTextBox1.Text.Replace("-0.0000", "0.0000"))
+                       result.Hide()
+                       Ui.Click(form.Button_EPS_Connect)
+                       Ui.WaitFor(Function() form.Button_EPS_Connect.Text = "USB/LAN Connect", "the EPS disconnection")
+                       Pm.Dev.Device.Status.Remove(584)
+                   End Sub)
+        End Using
+    End Sub
+
+End Class
