@@ -21,6 +21,11 @@ Public Class MeasurementTests
         Ui.WaitFor(Function() form.Button_EPS_Connect.Text = "Disconnect", "the EPS connection")
     End Sub
 
+    Private Sub DisconnectEps(form As PM_GUI.Form1)
+        Ui.Click(form.Button_EPS_Connect)
+        Ui.WaitFor(Function() form.Button_EPS_Connect.Text = "USB/LAN Connect", "the EPS disconnection")
+    End Sub
+
     <Fact>
     Public Sub MuellerMatrixOfAnIdenticalDutIsTheIdentity()
         Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
@@ -39,9 +44,41 @@ Public Class MeasurementTests
                        Assert.Contains("Mean Loss: 0.0000 dB", result.RichTextBox1.Text.Replace("-0.0000", "0.0000"))
                        Assert.Contains("PDL:       0.0000 dB", result.RichTextBox1.Text.Replace("-0.0000", "0.0000"))
                        result.Hide()
-                       Ui.Click(form.Button_EPS_Connect)
-                       Ui.WaitFor(Function() form.Button_EPS_Connect.Text = "USB/LAN Connect", "the EPS disconnection")
+                       DisconnectEps(form)
                        Pm.Dev.Device.Status.Remove(584)
+                   End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReferenceMeasurementWithoutTheTriggerTimesOut()
+        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
+            Ui.Run(Sub()
+                       Dim form = Pm.Form
+                       ConnectEps(form)
+                       ' 584 bit 0 stays set: the device never sees the EPS trigger.
+                       Ui.MessageBoxes.Clear()
+                       Ui.Click(form.Button_Mueller_REF)
+                       Ui.WaitFor(Function() form.TabControl.Enabled And Ui.MessageBoxes.Count > 0, "the timeout")
+                       Assert.Equal("Timeout reached. Check BNC cable.", Ui.MessageBoxes(0))
+                       DisconnectEps(form)
+                   End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExtinctionMethodFindsMaximumAndMinimumPower()
+        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
+            Ui.Run(Sub()
+                       Dim form = Pm.Form
+                       ConnectEps(form)
+                       Ui.MessageBoxes.Clear()
+                       Ui.Click(form.Button_Extinction_PDL_Measurement)
+                       Ui.WaitFor(Function() Ui.MessageBoxes.Count > 0, "the PDL evaluation", 60)
+                       Assert.Contains("Max. Power: 012.50 µW", Ui.MessageBoxes(0))
+                       Assert.Contains("Min. Power: 012.50 µW", Ui.MessageBoxes(0))
+                       Assert.Contains("PDL = 0 dB", Ui.MessageBoxes(0))
+                       DisconnectEps(form)
                    End Sub)
         End Using
     End Sub

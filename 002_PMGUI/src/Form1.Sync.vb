@@ -36,10 +36,6 @@ Partial Public Class Form1
             param.DevEPS.Init = False
             param.DevEPS.Init_Finished = True
         End If
-        If param.DevLU.Init Then
-            param.DevLU.Init = False
-            param.DevLU.Init_Finished = True
-        End If
 
         If IsConnected(param.DevPM) Then
             SyncLiveData(param)
@@ -278,8 +274,8 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' The measurement sequences with the EPS (and the LU): each ends with its Finished flag when
-    ''' it succeeded, and gives the screens back (EnableUI) either way.
+    ''' The measurement sequences with the EPS: each ends with its Finished flag when it
+    ''' succeeded, and gives the screens back (EnableUI) either way.
     ''' </summary>
     Private Sub SyncMeasurements(ByRef param As WorkParameters)
         If param.DevTest.GenerateTable Then
@@ -300,11 +296,6 @@ Partial Public Class Form1
         If param.DevTest.MeasExtinction Then
             param.DevTest.MeasExtinction = False
             If PDL_Extinction_messen(param) > 0 Then param.DevTest.MeasExtinctionFinished = True
-            param.DevTest.EnableUI = True
-        End If
-        If param.DevTest.SweepLU1000Start And IsConnected(param.DevLU) Then
-            param.DevTest.SweepLU1000Start = False
-            If SweepLU1000Func(param) >= 0 Then param.DevTest.SweepLU1000Finished = True
             param.DevTest.EnableUI = True
         End If
     End Sub
