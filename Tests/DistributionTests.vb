@@ -26,8 +26,11 @@ Public Class DistributionTests
 
                    Dim power = PM_GUI.My.MyProject.Forms.Power_Distribution_Form
                    Ui.Click(form.Button_Power_Distribution)
+                   power.NumBoxHistSr.Value = 3
+                   power.NumBoxHistSel.Value = 2
                    power.ButtonStart.PerformClick()
                    Pm.WaitForWrite(744, 4)
+                   Assert.Equal(26, Pm.Dev.Device.Registers(749))
                    Ui.WaitFor(Function() form.WP.PowHistDataArray(7) = 7 And power.PictureBoxHist.Image IsNot Nothing, "the power histogram", 10)
                    power.ButtonStop.PerformClick()
                    Pm.WaitForWrite(744, 8)

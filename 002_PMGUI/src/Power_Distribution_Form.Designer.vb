@@ -27,6 +27,10 @@ Partial Class Power_Distribution_Form
         Me.NumBoxHistTau = New System.Windows.Forms.NumericUpDown()
         Me.LabelHistClkexp = New System.Windows.Forms.Label()
         Me.NumBoxHistClkexp = New System.Windows.Forms.NumericUpDown()
+        Me.LabelHistSr = New System.Windows.Forms.Label()
+        Me.NumBoxHistSr = New System.Windows.Forms.NumericUpDown()
+        Me.LabelHistSel = New System.Windows.Forms.Label()
+        Me.NumBoxHistSel = New System.Windows.Forms.NumericUpDown()
         Me.ButtonStart = New System.Windows.Forms.Button()
         Me.ButtonStop = New System.Windows.Forms.Button()
         Me.LabelWarningDelay = New System.Windows.Forms.Label()
@@ -68,6 +72,38 @@ Partial Class Power_Distribution_Form
         Me.NumBoxHistClkexp.Value = New Decimal(New Integer() {0, 0, 0, 0})
         Me.NumBoxHistClkexp.Name = "NumBoxHistClkexp"
         Me.NumBoxHistClkexp.TabIndex = 3
+        '
+        'LabelHistSr
+        '
+        Me.LabelHistSr.Location = New System.Drawing.Point(266, 8)
+        Me.LabelHistSr.Size = New System.Drawing.Size(24, 23)
+        Me.LabelHistSr.Text = "Sr"
+        Me.LabelHistSr.Name = "LabelHistSr"
+        Me.LabelHistSr.TabIndex = 10
+        '
+        'NumBoxHistSr
+        '
+        Me.NumBoxHistSr.Location = New System.Drawing.Point(290, 6)
+        Me.NumBoxHistSr.Size = New System.Drawing.Size(45, 20)
+        Me.NumBoxHistSr.Maximum = New Decimal(New Integer() {8191, 0, 0, 0})
+        Me.NumBoxHistSr.Name = "NumBoxHistSr"
+        Me.NumBoxHistSr.TabIndex = 11
+        '
+        'LabelHistSel
+        '
+        Me.LabelHistSel.Location = New System.Drawing.Point(338, 8)
+        Me.LabelHistSel.Size = New System.Drawing.Size(26, 23)
+        Me.LabelHistSel.Text = "Sel"
+        Me.LabelHistSel.Name = "LabelHistSel"
+        Me.LabelHistSel.TabIndex = 12
+        '
+        'NumBoxHistSel
+        '
+        Me.NumBoxHistSel.Location = New System.Drawing.Point(364, 6)
+        Me.NumBoxHistSel.Size = New System.Drawing.Size(40, 20)
+        Me.NumBoxHistSel.Maximum = New Decimal(New Integer() {7, 0, 0, 0})
+        Me.NumBoxHistSel.Name = "NumBoxHistSel"
+        Me.NumBoxHistSel.TabIndex = 13
         '
         'ButtonStart
         '
@@ -112,6 +148,10 @@ Partial Class Power_Distribution_Form
         Me.Controls.Add(Me.LabelWarningDelay)
         Me.Controls.Add(Me.ButtonStop)
         Me.Controls.Add(Me.ButtonStart)
+        Me.Controls.Add(Me.NumBoxHistSel)
+        Me.Controls.Add(Me.LabelHistSel)
+        Me.Controls.Add(Me.NumBoxHistSr)
+        Me.Controls.Add(Me.LabelHistSr)
         Me.Controls.Add(Me.NumBoxHistClkexp)
         Me.Controls.Add(Me.LabelHistClkexp)
         Me.Controls.Add(Me.NumBoxHistTau)
@@ -126,6 +166,10 @@ Partial Class Power_Distribution_Form
     Friend WithEvents NumBoxHistTau As System.Windows.Forms.NumericUpDown
     Friend WithEvents LabelHistClkexp As System.Windows.Forms.Label
     Friend WithEvents NumBoxHistClkexp As System.Windows.Forms.NumericUpDown
+    Friend WithEvents LabelHistSr As System.Windows.Forms.Label
+    Friend WithEvents NumBoxHistSr As System.Windows.Forms.NumericUpDown
+    Friend WithEvents LabelHistSel As System.Windows.Forms.Label
+    Friend WithEvents NumBoxHistSel As System.Windows.Forms.NumericUpDown
     Friend WithEvents ButtonStart As System.Windows.Forms.Button
     Friend WithEvents ButtonStop As System.Windows.Forms.Button
     Friend WithEvents LabelWarningDelay As System.Windows.Forms.Label

@@ -15,6 +15,8 @@ Public Class Power_Distribution_Form
     Private Sub ButtonStart_Click(sender As Object, e As EventArgs) Handles ButtonStart.Click
         Form1.WP.PowHistTau = NumBoxHistTau.Value
         Form1.WP.PowHistClkDiv = NumBoxHistClkexp.Value
+        Form1.WP.PowHistSr = NumBoxHistSr.Value
+        Form1.WP.PowHistSel = NumBoxHistSel.Value
         Form1.WP.PowerDistributionStop = True
         Form1.WP.PowerDistributionStart = True
         Form1.WP.PowerDistributionEnUpdate = True
