@@ -19,7 +19,7 @@ Public Class DistributionTests
                    Pm.WaitForWrite(744, 1)
                    Assert.Equal(19, Pm.Dev.Device.Registers(748))
                    ' Bin 5: high word 0, middle word 1, low word 2.
-                   Ui.WaitFor(Function() form.WP.HistDataArray(5) = 65538 And speed.PictureBoxHist.Image IsNot Nothing, "the speed histogram", 10)
+                   Ui.WaitFor(Function() form.WP.HistDataArray(5) = 65538 And speed.Chart1.Series(0).Points.Count = 1024, "the speed histogram", 10)
                    speed.ButtonStop.PerformClick()
                    Pm.WaitForWrite(744, 2)
                    speed.Close()
@@ -31,7 +31,7 @@ Public Class DistributionTests
                    power.ButtonStart.PerformClick()
                    Pm.WaitForWrite(744, 4)
                    Assert.Equal(26, Pm.Dev.Device.Registers(749))
-                   Ui.WaitFor(Function() form.WP.PowHistDataArray(7) = 7 And power.PictureBoxHist.Image IsNot Nothing, "the power histogram", 10)
+                   Ui.WaitFor(Function() form.WP.PowHistDataArray(7) = 7 And power.Chart1.Series(0).Points.Count = 1024, "the power histogram", 10)
                    power.ButtonStop.PerformClick()
                    Pm.WaitForWrite(744, 8)
                    power.Close()

@@ -5,11 +5,10 @@
 Public Class Power_Distribution_Form
 
     Public Sub HistUpdate()
-        Dim X(Form1.WP.PowHistDataArray.Length - 1) As Double
-        For i As Integer = 0 To X.Length - 1
-            X(i) = i
+        Chart1.Series(0).Points.Clear()
+        For i As Integer = 0 To Form1.WP.PowHistDataArray.Length - 1
+            Chart1.Series(0).Points.AddXY(i, Form1.WP.PowHistDataArray(i))
         Next
-        Speed_Distribution_Form.PlotHistogram(PictureBoxHist, Form1.WP.PowHistDataArray, X, "(bin)")
     End Sub
 
     Private Sub ButtonStart_Click(sender As Object, e As EventArgs) Handles ButtonStart.Click

@@ -32,7 +32,11 @@ Partial Class Speed_Distribution_Form
         Me.ButtonStart = New System.Windows.Forms.Button()
         Me.ButtonStop = New System.Windows.Forms.Button()
         Me.LabelWarningDelay = New System.Windows.Forms.Label()
-        Me.PictureBoxHist = New System.Windows.Forms.PictureBox()
+        Dim ChartArea1 As System.Windows.Forms.DataVisualization.Charting.ChartArea = New System.Windows.Forms.DataVisualization.Charting.ChartArea()
+        Dim Legend1 As System.Windows.Forms.DataVisualization.Charting.Legend = New System.Windows.Forms.DataVisualization.Charting.Legend()
+        Dim Series1 As System.Windows.Forms.DataVisualization.Charting.Series = New System.Windows.Forms.DataVisualization.Charting.Series()
+        Me.Chart1 = New System.Windows.Forms.DataVisualization.Charting.Chart()
+        CType(Me.Chart1, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         'LabelHistTau
@@ -114,21 +118,29 @@ Partial Class Speed_Distribution_Form
         Me.LabelWarningDelay.Name = "LabelWarningDelay"
         Me.LabelWarningDelay.TabIndex = 8
         '
-        'PictureBoxHist
+        'Chart1
         '
-        Me.PictureBoxHist.Anchor = CType(System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
-        Me.PictureBoxHist.BackColor = System.Drawing.Color.White
-        Me.PictureBoxHist.Location = New System.Drawing.Point(8, 70)
-        Me.PictureBoxHist.Size = New System.Drawing.Size(600, 330)
-        Me.PictureBoxHist.Name = "PictureBoxHist"
-        Me.PictureBoxHist.TabIndex = 9
+        Me.Chart1.Anchor = CType(System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
+        ChartArea1.Name = "ChartArea1"
+        Me.Chart1.ChartAreas.Add(ChartArea1)
+        Legend1.Name = "Legend1"
+        Me.Chart1.Legends.Add(Legend1)
+        Me.Chart1.Location = New System.Drawing.Point(8, 70)
+        Me.Chart1.Name = "Chart1"
+        Series1.ChartArea = "ChartArea1"
+        Series1.ChartType = System.Windows.Forms.DataVisualization.Charting.SeriesChartType.Line
+        Series1.Legend = "Legend1"
+        Series1.Name = "Histogram"
+        Me.Chart1.Series.Add(Series1)
+        Me.Chart1.Size = New System.Drawing.Size(600, 330)
+        Me.Chart1.TabIndex = 9
         '
         'Speed_Distribution_Form
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(616, 408)
-        Me.Controls.Add(Me.PictureBoxHist)
+        Me.Controls.Add(Me.Chart1)
         Me.Controls.Add(Me.LabelWarningDelay)
         Me.Controls.Add(Me.ButtonStop)
         Me.Controls.Add(Me.ButtonStart)
@@ -140,6 +152,7 @@ Partial Class Speed_Distribution_Form
         Me.Controls.Add(Me.LabelHistTau)
         Me.Name = "Speed_Distribution_Form"
         Me.Text = "SOP Speed Distribution"
+        CType(Me.Chart1, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 
     End Sub
@@ -153,5 +166,5 @@ Partial Class Speed_Distribution_Form
     Friend WithEvents ButtonStart As System.Windows.Forms.Button
     Friend WithEvents ButtonStop As System.Windows.Forms.Button
     Friend WithEvents LabelWarningDelay As System.Windows.Forms.Label
-    Friend WithEvents PictureBoxHist As System.Windows.Forms.PictureBox
+    Friend WithEvents Chart1 As System.Windows.Forms.DataVisualization.Charting.Chart
 End Class

@@ -125,6 +125,12 @@ Namespace System.Windows.Forms.DataVisualization.Charting
             Return X.Count - 1
         End Function
 
+        Public Sub Clear()
+            X.Clear()
+            Y.Clear()
+            If Owner IsNot Nothing Then Owner.Invalidate()
+        End Sub
+
         Public ReadOnly Property Count As Integer
             Get
                 Return X.Count
