@@ -44,7 +44,6 @@ Partial Public Class Form1
             If IsConnected(param.DevEPS) Then SyncMeasurements(param)
         End If
 
-        If BGW.CancellationPending Then param.BGW_IsCancelled = True
         param.BGW_RunTime = TimeSpan.FromTicks(Now.Ticks - t_start.Ticks)
         ' An idle pass waits a little, so that the worker does not spin.
         If param.BGW_RunTime.TotalMilliseconds < 20 Then Thread.Sleep(20)
@@ -147,10 +146,6 @@ Partial Public Class Form1
             SyncBarsFr(param)
         End If
         If param.ShowSphereFr Then
-            If param.UpdateAllBloks Then
-                param.UpdateAllBloks = False
-                param.UpdatedBlocks = &H1FFFFFFUI
-            End If
             For Block As Integer = 0 To 24
                 If (param.UpdatedBlocks And (1UI << Block)) > 0 Then Comm.ReadRegisterFr(param.DevPM, CUShort(Block), param.SphereData(Block))
             Next
