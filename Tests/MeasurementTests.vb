@@ -8,12 +8,17 @@ Public Class MeasurementTests
         Me.Pm = pm
         ' The 14 output states of a table: power 30000, Stokes vectors spread over the sphere.
         For k As Integer = 0 To 13
-            Dim theta As Double = Math.Acos(1 - 2 * (k + 0.5) / 14)
-            Dim phi As Double = k * Math.PI * (3 - Math.Sqrt(5))
-            Dim s As Double() = {Math.Sin(theta) * Math.Cos(phi), Math.Sin(theta) * Math.Sin(phi), Math.Cos(theta)}
+            Dim s As Double() = SpreadSop(k)
             pm.Dev.Device.Samples(CUInt(k)) = {30000US, CUShort(32768 + 16384 * s(0)), CUShort(32768 + 16384 * s(1)), CUShort(32768 + 16384 * s(2))}
         Next
     End Sub
+
+    ''' <summary>The k-th of 14 unit Stokes vectors spread evenly over the sphere.</summary>
+    Public Shared Function SpreadSop(k As Integer) As Double()
+        Dim theta As Double = Math.Acos(1 - 2 * (k + 0.5) / 14)
+        Dim phi As Double = k * Math.PI * (3 - Math.Sqrt(5))
+        Return {Math.Sin(theta) * Math.Cos(phi), Math.Sin(theta) * Math.Sin(phi), Math.Cos(theta)}
+    End Function
 
     Private Sub ConnectEps(form As PM_GUI.Form1)
         form.ComboBox_EPS_List.Text = "127.0.0.26"

@@ -155,4 +155,68 @@ Public Class SyncDeviceTests
                End Sub)
     End Sub
 
+    ''' <summary>Puts on the live registers a Stokes vector of 100 µW with DOP 0.8 along unit vector s.</summary>
+    Private Sub SetDepolarizedSop(s As Double())
+        Pm.Dev.Device.Registers(522) = 100
+        Pm.Dev.Device.Registers(523) = 0
+        For i As Integer = 0 To 2
+            Dim value As Double = 80 * s(i)
+            Pm.Dev.Device.Registers(530 + 2 * i) = CUShort(32768 + Math.Floor(value))
+            Pm.Dev.Device.Registers(531 + 2 * i) = CUShort(CInt((value - Math.Floor(value)) * 65535) Xor 32768)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub InputCalibrationRestoresTheDopOfScrambledStates()
+        Ui.Run(Sub()
+                   Dim form = Pm.Form
+                   Dim dialog = PM_GUI.My.MyProject.Forms.RandomizationForm
+                   Dim shown As String = Nothing
+                   ' The dialog is modal on this thread: it is read and answered from another.
+                   Call New Threading.Thread(Sub()
+                                                 Do Until dialog.Visible
+                                                     Threading.Thread.Sleep(20)
+                                                 Loop
+                                                 dialog.BeginInvoke(Sub()
+                                                                        shown = dialog.LabelRandomization.Text & " | " & dialog.LabelMatrices.Text
+                                                                        Ui.Click(dialog.ButtonAccept)
+                                                                    End Sub)
+                                             End Sub) With {.IsBackground = True}.Start()
+                   form.CheckBoxCalPDL.Checked = True
+                   form.CheckBoxCalDOP.Checked = True
+                   SetDepolarizedSop(MeasurementTests.SpreadSop(0))
+                   Ui.Click(form.ButtonCalInputPDL)
+                   ' The fiber "moves": each vector the worker reports taken is followed by the next state.
+                   Dim seen As String = "", k As Integer = 0
+                   Ui.WaitFor(Function()
+                                  If form.LabelProgressString.Text <> seen Then
+                                      seen = form.LabelProgressString.Text
+                                      k += 1
+                                      SetDepolarizedSop(MeasurementTests.SpreadSop(k Mod 14))
+                                  End If
+                                  Return shown IsNot Nothing And form.TabControl.Enabled
+                              End Function, "the calibration", 60)
+                   Assert.Matches("^Achieved Randomization : 0\.\d\d \| Measured Matrices : \d\d+$", shown)
+                   Dim s As Double() = MeasurementTests.SpreadSop(3)
+                   Dim corrected = form.WP.DevTest.CalPDL_PDLDkopp * form.WP.DevTest.CalPDL_DEPkopp * New MathNet.Numerics.LinearAlgebra.Double.DenseVector({100, 80 * s(0), 80 * s(1), 80 * s(2)})
+                   Assert.InRange(Math.Sqrt(corrected(1) ^ 2 + corrected(2) ^ 2 + corrected(3) ^ 2) / corrected(0), 0.98, 1.02)
+                   form.ClearDUTPDLCal()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CancelledCalibrationKeepsTheCorrectionAndGivesTheScreensBack()
+        Ui.Run(Sub()
+                   Dim form = Pm.Form
+                   Dim before = form.WP.DevTest.CalPDL_DEPkopp
+                   Ui.Click(form.ButtonCalInputPDL)
+                   Ui.WaitFor(Function() form.WP.DevTest.CalPDL_active, "the calibration start")
+                   Assert.False(form.TabControl.Enabled)
+                   Ui.Click(form.ButtonCancelProcess)
+                   Ui.WaitFor(Function() form.TabControl.Enabled, "the cancel")
+                   Assert.False(form.WP.DevTest.CalPDL_active)
+                   Assert.Same(before, form.WP.DevTest.CalPDL_DEPkopp)
+               End Sub)
+    End Sub
+
 End Class

@@ -41,6 +41,7 @@ Partial Public Class Form1
             SyncLiveData(param)
             SyncRequests(param)
             SyncRecording(param)
+            SyncCalPDL(param)
             If IsConnected(param.DevEPS) Then SyncMeasurements(param)
         End If
 
@@ -294,5 +295,50 @@ Partial Public Class Form1
             param.DevTest.EnableUI = True
         End If
     End Sub
+
+    ''' <summary>
+    ''' DOP/PDL recalibration ("Cal. INPUT" / "Cal. DUT"): one Stokes vector in µW is taken each pass
+    ''' while the fiber is moved, for 15 s from PDLCalStartDate. RandomizationForm then shows the
+    ''' coverage: Continue (Yes) takes 15 s more, Restart (No) starts again, Accept (OK) evaluates the
+    ''' vectors into the PDL and/or DOP correction that the check boxes chose, Cancel keeps the old one.
+    ''' </summary>
+    Private Sub SyncCalPDL(ByRef param As WorkParameters)
+        If param.DevTest.CalPDL Or param.DevTest.CalPDL_isDUT Then
+            param.DevTest.CalPDL = False
+            param.DevTest.CalPDL_isDUT = False
+            param.DevTest.CalPDL_cancel = False
+            param.DevTest.CalPDL_Sout0 = New List(Of DenseVector)
+            PDLCalStartDate = Now
+            param.DevTest.CalPDL_active = True
+        End If
+        If Not param.DevTest.CalPDL_active Then Return
+
+        param.DevTest.CalPDL_Sout0.Add(DirectCast(getStokes_uW(param.DevPM), DenseVector))
+        Dim Seconds As Double = (Now - PDLCalStartDate).TotalSeconds
+        BGW.ReportProgress(CInt(Seconds / 15 * 100), "Calibrating: " & param.DevTest.CalPDL_Sout0.Count & " SOPs measured...")
+        Dim Choice As DialogResult = DialogResult.Cancel
+        If Seconds < 15 And Not param.DevTest.CalPDL_cancel Then Return
+        If Not param.DevTest.CalPDL_cancel Then Choice = CType(Invoke(New Func(Of List(Of DenseVector), DialogResult)(AddressOf AskRandomization), param.DevTest.CalPDL_Sout0), DialogResult)
+
+        If Choice = DialogResult.No Then param.DevTest.CalPDL_Sout0.Clear()
+        If Choice = DialogResult.No Or Choice = DialogResult.Yes Then
+            PDLCalStartDate = Now
+            Return
+        End If
+        param.DevTest.CalPDL_active = False
+        Dim PDLDkopp As DenseMatrix = Nothing
+        Dim DEPkopp As DenseMatrix = Nothing
+        If Choice = DialogResult.OK AndAlso MatrixAlgorithms.PDL0korr_measure_eval_n72_vect(param.DevTest.CalPDL_Sout0, PDLDkopp, DEPkopp) = 1 Then
+            If param.DevTest.CalPDL_PDL Then param.DevTest.CalPDL_PDLDkopp = PDLDkopp
+            If param.DevTest.CalPDL_DOP Then param.DevTest.CalPDL_DEPkopp = DEPkopp
+        End If
+        param.DevTest.EnableUI = True
+    End Sub
+
+    Private Function AskRandomization(Sout0 As List(Of DenseVector)) As DialogResult
+        RandomizationForm.LabelRandomization.Text = "Achieved Randomization : " & MatrixAlgorithms.getRandomization(Sout0).ToString("0.00")
+        RandomizationForm.LabelMatrices.Text = "Measured Matrices : " & Sout0.Count
+        Return RandomizationForm.ShowDialog(Me)
+    End Function
 
 End Class
