@@ -289,6 +289,11 @@ Partial Public Class Form1
             If MeasMuellerBGW(False, True, 1, True, param, True, 0, 0, False) >= 0 Then param.DevTest.MeasDUTFinished = True
             param.DevTest.EnableUI = True
         End If
+        If param.DevTest.StopTable Then
+            param.DevTest.StopTable = False
+            ' Back to the EPS's own fixed voltages, as the optimization does before it (Form1.6.vb).
+            Comm.WriteRegister(param.DevEPS, 229, 0)
+        End If
         If param.DevTest.MeasExtinction Then
             param.DevTest.MeasExtinction = False
             If PDL_Extinction_messen(param) > 0 Then param.DevTest.MeasExtinctionFinished = True
