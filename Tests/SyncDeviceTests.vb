@@ -184,6 +184,7 @@ Public Class SyncDeviceTests
                                              End Sub) With {.IsBackground = True}.Start()
                    form.CheckBoxCalPDL.Checked = True
                    form.CheckBoxCalDOP.Checked = True
+                   Dim live As UShort() = Pm.Dev.Device.Registers.Skip(522).Take(14).ToArray()
                    SetDepolarizedSop(MeasurementTests.SpreadSop(0))
                    Ui.Click(form.ButtonCalInputPDL)
                    ' The fiber "moves": each vector the worker reports taken is followed by the next state.
@@ -201,6 +202,7 @@ Public Class SyncDeviceTests
                    Dim corrected = form.WP.DevTest.CalPDL_PDLDkopp * form.WP.DevTest.CalPDL_DEPkopp * New MathNet.Numerics.LinearAlgebra.Double.DenseVector({100, 80 * s(0), 80 * s(1), 80 * s(2)})
                    Assert.InRange(Math.Sqrt(corrected(1) ^ 2 + corrected(2) ^ 2 + corrected(3) ^ 2) / corrected(0), 0.98, 1.02)
                    form.ClearDUTPDLCal()
+                   Array.Copy(live, 0, Pm.Dev.Device.Registers, 522, live.Length)
                End Sub)
     End Sub
 
