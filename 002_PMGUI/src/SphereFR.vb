@@ -87,18 +87,8 @@ Public Class SphereFR
     ''' sphere).
     ''' </summary>
     Public Sub RotToCenter(ByVal AxisX As Single, ByVal AxisY As Single, ByVal Angle As Single)
-        Dim c As Single = CSng(Math.Cos(Angle))
-        Dim s As Single = CSng(Math.Sin(Angle))
-        Dim R As New MathNet.Numerics.LinearAlgebra.Single.DenseMatrix(3, 3)
-        R(0, 0) = c + AxisX * AxisX * (1 - c)
-        R(0, 1) = AxisX * AxisY * (1 - c)
-        R(0, 2) = AxisY * s
-        R(1, 0) = AxisX * AxisY * (1 - c)
-        R(1, 1) = c + AxisY * AxisY * (1 - c)
-        R(1, 2) = -AxisX * s
-        R(2, 0) = -AxisY * s
-        R(2, 1) = AxisX * s
-        R(2, 2) = c
+        Dim Axis As New MathNet.Numerics.LinearAlgebra.Double.DenseVector({AxisX, AxisY, 0.0})
+        Dim R As MathNet.Numerics.LinearAlgebra.Matrix(Of Single) = MatrixAlgorithms.fRotationOfvp(Axis, Angle).Map(Function(x) CSng(x))
         Form1.WP.Gmat = R * Form1.WP.Gmat
         Form1.WP.NewG = True
     End Sub

@@ -218,6 +218,11 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
 
+        ''' <summary>The color set on series i, or one of the palette.</summary>
+        Private Function SeriesColor(i As Integer) As Color
+            Return If(Series(i).Color.IsEmpty, Palette(i Mod Palette.Length), Series(i).Color)
+        End Function
+
         ''' <summary>The axis range: the set limits, or the extent of the data drawn against it.</summary>
         Private Shared Function Range(axis As Axis, values As IEnumerable(Of Double)) As Double()
             Dim lo As Double = axis.Minimum
@@ -288,7 +293,7 @@ Namespace System.Windows.Forms.DataVisualization.Charting
             For i As Integer = 0 To Series.Count - 1
                 Dim s As Series = Series(i)
                 Dim r As Double() = If(s.YAxisType = AxisType.Secondary, y2r, yr)
-                Dim color As Color = If(s.Color.IsEmpty, Palette(i Mod Palette.Length), s.Color)
+                Dim color As Color = SeriesColor(i)
                 Dim pts(s.Points.Count - 1) As PointF
                 For k As Integer = 0 To pts.Length - 1
                     pts(k) = New PointF(px(s.Points.X(k)), py(s.Points.Y(k), r))
@@ -314,7 +319,7 @@ Namespace System.Windows.Forms.DataVisualization.Charting
             Dim ly As Single = plot.Top + 4
             For i As Integer = 0 To Series.Count - 1
                 If Not Series(i).IsVisibleInLegend Or Legends.Count = 0 Then Continue For
-                Using brush As New SolidBrush(If(Series(i).Color.IsEmpty, Palette(i Mod Palette.Length), Series(i).Color))
+                Using brush As New SolidBrush(SeriesColor(i))
                     g.FillRectangle(brush, plot.Right - 90, ly + 4, 10, 4)
                 End Using
                 g.DrawString(Series(i).Name, Font, Brushes.Black, plot.Right - 76, ly)
