@@ -1,8 +1,8 @@
 Imports System.IO
 
 ''' <summary>
-''' Writes recorded data sets: the header that Form1.read_header parses back, and the records
-''' through Form1.SaveData_BGW.
+''' Writes recorded data sets: the header that Form1.read_header parses back, and the records as
+''' Form1.SaveData_BGW writes them (binary 16-byte records or CR-terminated text lines).
 ''' </summary>
 Public Class PM_FileIO
 
@@ -50,12 +50,25 @@ Public Class PM_FileIO
     End Sub
 
     ''' <summary>
-    ''' Writes the data set to Form1.System_Filename through Form1.SaveData_BGW: a new file (the
-    ''' caller sets LastSavedIndex to -1), as text when its name ends in ".txt", else binary.
+    ''' Writes records 0 .. DataMaxIndex to Form1.System_Filename, as text when its name ends in
+    ''' ".txt", else binary.
     ''' </summary>
     Public Sub SaveData(ByVal fp As Form1.FileParams)
-        fp.OscSaveFilename = Form1.System_Filename
-        Form1.SaveData_BGW(fp)
+        fp.IsBinary = Not Form1.System_Filename.EndsWith(".txt")
+        Using sw As New BinaryWriter(New FileStream(Form1.System_Filename, FileMode.Create))
+            Write_Header(sw, fp)
+            For i As Integer = 0 To fp.DataMaxIndex
+                If fp.IsBinary Then
+                    sw.Write(fp.TimeStamps_ns(i))
+                    sw.Write(fp.Data1(i))
+                    sw.Write(fp.Data2(i))
+                    sw.Write(fp.Data3(i))
+                    sw.Write(fp.Data4(i))
+                Else
+                    sw.Write(Text.Encoding.ASCII.GetBytes(CStr(fp.TimeStamps_ns(i)) & ",   " & CStr(fp.Data1(i)) & ",   " & CStr(fp.Data2(i)) & ",   " & CStr(fp.Data3(i)) & ",   " & CStr(fp.Data4(i)) & vbCr))
+                End If
+            Next
+        End Using
     End Sub
 
 End Class
