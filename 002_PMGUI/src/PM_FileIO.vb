@@ -51,7 +51,8 @@ Public Class PM_FileIO
 
     ''' <summary>
     ''' Writes records 0 .. DataMaxIndex to Form1.System_Filename, as text when its name ends in
-    ''' ".txt", else binary.
+    ''' ".txt", else binary. Called on the UI thread, so not through SaveData_BGW, whose progress
+    ''' report throws there between worker passes.
     ''' </summary>
     Public Sub SaveData(ByVal fp As Form1.FileParams)
         fp.IsBinary = Not Form1.System_Filename.EndsWith(".txt")
