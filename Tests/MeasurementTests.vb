@@ -20,13 +20,13 @@ Public Class MeasurementTests
         Return {Math.Sin(theta) * Math.Cos(phi), Math.Sin(theta) * Math.Sin(phi), Math.Cos(theta)}
     End Function
 
-    Private Sub ConnectEps(form As PM_GUI.Form1)
+    Public Shared Sub ConnectEps(form As PM_GUI.Form1)
         form.ComboBox_EPS_List.Text = "127.0.0.26"
         Ui.Click(form.Button_EPS_Connect)
         Ui.WaitFor(Function() form.Button_EPS_Connect.Text = "Disconnect", "the EPS connection")
     End Sub
 
-    Private Sub DisconnectEps(form As PM_GUI.Form1)
+    Public Shared Sub DisconnectEps(form As PM_GUI.Form1)
         Ui.Click(form.Button_EPS_Connect)
         Ui.WaitFor(Function() form.Button_EPS_Connect.Text = "USB/LAN Connect", "the EPS disconnection")
     End Sub
@@ -54,6 +54,47 @@ Public Class MeasurementTests
                        Assert.False(form.Button_Mueller_REF.Enabled)
                        DisconnectEps(form)
                        Pm.Dev.Device.Status.Remove(584)
+                   End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CancelledReferenceDoesNotOfferTheDutMeasurement()
+        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
+            Ui.Run(Sub()
+                       Dim form = Pm.Form
+                       ConnectEps(form)
+                       ' Without BNC sync the reference takes a second a state.
+                       form.CheckBoxSyncBNC1.Checked = False
+                       Dim states As Integer = form.ComboBoxIStates.SelectedIndex
+                       form.ComboBoxIStates.SelectedIndex = 7
+                       Ui.Click(form.Button_Mueller_GEN)
+                       Ui.WaitFor(Function() form.Button_Mueller_REF.Enabled And form.TabControl.Enabled, "the table", 120)
+                       Ui.Click(form.Button_Mueller_REF)
+                       Ui.WaitFor(Function() form.LabelProgressString.Text.StartsWith("Measuring SOP 2"), "the reference under way")
+                       Ui.Click(form.ButtonCancelProcess)
+                       Ui.WaitFor(Function() form.TabControl.Enabled, "the cancel")
+                       Assert.False(form.Button_Mueller_DUT.Enabled)
+                       form.CheckBoxSyncBNC1.Checked = True
+                       form.ComboBoxIStates.SelectedIndex = states
+                       DisconnectEps(form)
+                   End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DelayMeasurementSetupZeroesTheBncDelayAndLetsTheEpsTrigger()
+        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
+            Ui.Run(Sub()
+                       Dim form = Pm.Form
+                       ConnectEps(form)
+                       Pm.Dev.Device.Registers(739) = 77
+                       Ui.Click(form.ButtonDUTDelayMeas)
+                       Ui.WaitFor(Function() eps.Device.Registers(226) = 3, "the EPS trigger mode")
+                       Assert.Equal(0, Pm.Dev.Device.Registers(739))
+                       form.RadioButtonNormal.Checked = True
+                       form.RadioButtonExtGateTrig0.Checked = True
+                       DisconnectEps(form)
                    End Sub)
         End Using
     End Sub

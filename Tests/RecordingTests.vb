@@ -98,6 +98,67 @@ Public Class RecordingTests
     End Sub
 
     <Fact>
+    Public Sub TriggeredAutoSaveWritesTheBlockAndItsIndexAndTheScopeReloadsIt()
+        Ui.Run(Sub()
+                   Dim form = Pm.Form
+                   form.RadioButtonExtGateTrig1.Checked = True
+                   form.Numbox_Memory_Exponent.Value = 10
+                   form.RadioButtonTriggeredGated.Checked = True
+                   form.ComboBoxSaveIndexFile.SelectedIndex = 1
+                   Ui.Click(form.Button_Activate_Int_Trigger)
+                   ' 2^(26 - 10) - 1 blocks may be re-armed.
+                   Pm.WaitForWrite(591, 65535)
+                   Ui.WaitFor(Function() (Pm.Dev.Device.Registers(584) And 29) = 29, "the triggered recording start")
+                   Pm.Dev.Device.Status(584) = Pm.Dev.Device.Registers(584)
+                   Ui.FileDialogAnswers.Enqueue(Path.Combine(Dir, "event.bin"))
+                   Ui.Click(form.ButtonStartSaving)
+                   Pm.Dev.Device.Status(590) = 1
+                   Ui.WaitFor(Function() form.WP.FilesSaved = 1, "the first block saved")
+                   Ui.Click(form.ButtonStartSaving)
+                   Ui.Click(form.Button_Activate_Int_Trigger)
+                   Pm.WaitForWrite(584, 0)
+                   Pm.Dev.Device.Status(584) = 0
+                   Pm.Dev.Device.Status.Remove(590)
+                   Dim index As String() = IO.File.ReadAllLines(Path.Combine(Dir, "event_index.txt"))
+                   Assert.Single(index)
+                   Assert.Matches("^1\t\d{4}-\d\d-\d\d \d\d:\d\d:\d\d\.\d{3}\t.*event_001\.bin$", index(0))
+                   ' The scope's file mode opens the block just saved.
+                   Dim scope = PM_GUI.My.MyProject.Forms.Oscilloscope
+                   scope.Show()
+                   scope.RadioButtonFile.Checked = True
+                   Assert.Equal(1023, form.WP.CurrentMemoryParameters.DataMaxIndex)
+                   Assert.Equal(CUShort(100 + 50), form.WP.CurrentMemoryParameters.Data1(50))
+                   scope.RadioButtonMemory.Checked = True
+                   scope.Hide()
+                   form.ComboBoxSaveIndexFile.SelectedIndex = 0
+                   form.RadioButtonNormal.Checked = True
+                   form.RadioButtonExtGateTrig0.Checked = True
+                   form.WP.SDRAM_IsCyclic = False
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub StopSavingDropsTheSaveStillPending()
+        Ui.Run(Sub()
+                   Dim form = Pm.Form
+                   Dim file As String = Path.Combine(Dir, "pending.bin")
+                   Ui.FileDialogAnswers.Enqueue(Path.Combine(Dir, "stopped.bin"))
+                   Ui.Click(form.ButtonStartSaving)
+                   ' The worker ends its pass; the next starts only when this thread pumps again.
+                   Do Until form.WP.BGW_Status = 1
+                       Threading.Thread.Sleep(5)
+                   Loop
+                   ' A block's save that the screens requested, then "Stop Saving".
+                   form.WP.CurrentMemoryParameters.OscSaveFilename = file
+                   form.WP.CurrentMemoryParameters.OscSaveData = True
+                   Ui.Click(form.ButtonStartSaving)
+                   Assert.Equal("Start Saving", form.ButtonStartSaving.Text)
+                   Ui.WaitFor(Function() Not form.WP.CurrentMemoryParameters.OscSaveData, "the worker's next pass")
+                   Assert.False(IO.File.Exists(file))
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub HeaderOfAFileWithAnotherExtensionIsRefused()
         Ui.Run(Sub()
                    Dim form = Pm.Form

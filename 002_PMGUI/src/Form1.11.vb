@@ -495,13 +495,23 @@ Partial Public Class Form1
 
     End Sub
 
+    Private ProgressChangedPumping As Boolean
+
     ' This event handler updates the progress bar.
     Private Sub bgw_ProgressChanged(sender As Object,
       e As ProgressChangedEventArgs) Handles BGW.ProgressChanged
+        ' A report that comes after the main window closed is dropped: its DoEvents would take
+        ' the quit message that ends the program (under Mono).
+        If IsDisposed Then Exit Sub
         Call ShowProgress(e.ProgressPercentage, e.UserState)
         ' ProgressChanged is raised on the UI thread. DoEvents processes pending messages, so
-        ' other handlers can run before this returns.
+        ' other handlers can run before this returns. A report that DoEvents itself delivers does
+        ' not pump again: reports that come faster than they are shown (a long memory transfer)
+        ' would otherwise nest until the stack overflows.
+        If ProgressChangedPumping Then Exit Sub
+        ProgressChangedPumping = True
         Application.DoEvents()
+        ProgressChangedPumping = False
 
     End Sub
 

@@ -22,6 +22,9 @@ Partial Public Class Form1
     ''' polling loop.
     ''' </summary>
     Private Sub BGW_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BGW.RunWorkerCompleted
+        ' The worker's loop ends with the main window: a pass that ends after it closed would update
+        ' disposed controls, and the error shown then would take the program's quit message.
+        If IsDisposed Then Exit Sub
         Dim t_start As DateTime = Now
         ' A status of 0 on completion is recorded as a crashed worker run.
         If WP.BGW_Status = 0 Then
@@ -270,7 +273,7 @@ Partial Public Class Form1
         End If
         If WP.OscLoadSweepDataTriggeredFinished Then
             WP.OscLoadSweepDataTriggeredFinished = False
-            AnalyzeSweepDataTriggered_DLL()
+            AnalyzeSweepDataTriggered()
         End If
 
 
@@ -368,18 +371,18 @@ Partial Public Class Form1
         If TabControl.SelectedIndex = 5 And TabControl.TabPages(5).Enabled = True Then 'demodulation - moved to BGW
             WP.DeMod.ModDepth_Update = True 'read out GetModulationDepth (every time the timer clicks) - moved to BGW
             LabelCurrentModulationDepth.Text = Format(WP.DeMod.ModDepth, "00.0 %")
-            SetProgressbar(ProgressBarTrigger, CUShort(WP.DeMod.ModDepth * 100))
+            SetProgressbar(ProgressBarModulationDepth, CUShort(WP.DeMod.ModDepth * 100))
         Else
             WP.DeMod.ModDepth_Update = False
         End If
     End Sub
 
-    Private Sub AnalyzeSweepData()
-
-        '<find indexes of first borader positions after trigger which are lower than 20%>'
-        Dim rising_edge As New List(Of Integer)
-        Dim falling_edge As New List(Of Integer)
-
+    ''' <summary>
+    ''' The channels of a sweep recorded with blanking (AnalyzeSweepData, and the worker's sweep
+    ''' calibration): channel i is lit from falling_edge(i) to rising_edge(i) - 1. False, after the
+    ''' warning, when the edges do not fit mFreqList.
+    ''' </summary>
+    Private Function FindSweepChannels(ByRef rising_edge As List(Of Integer), ByRef falling_edge As List(Of Integer)) As Boolean
         Dim wrap_edge As New List(Of UShort)
 
         ' The threshold is 20 % of the largest Data1 sample, converted to UShort, so a maximum of
@@ -405,7 +408,7 @@ Partial Public Class Form1
             MsgBox("Warning: Unexpected number of Channels detected." & vbCr & _
                    "rising_edges: " & falling_edge.Count & vbCr & _
                    "falling_edges: " & rising_edge.Count)
-            Exit Sub
+            Return False
         End If
         'we need to shift the falling edge reference
         rising_edge.RemoveAt(0)
@@ -413,6 +416,16 @@ Partial Public Class Form1
         ' that entry i pairs with falling_edge i. Entries 100, 200, 300 become 200, 300, 400. This
         ' needs at least three channels, otherwise the index goes negative.
         rising_edge.Add(2 * rising_edge(rising_edge.Count - 1) - rising_edge(rising_edge.Count - 2))
+        Return True
+    End Function
+
+    Private Sub AnalyzeSweepData()
+
+        '<find indexes of first borader positions after trigger which are lower than 20%>'
+        Dim rising_edge As New List(Of Integer)
+        Dim falling_edge As New List(Of Integer)
+
+        If Not FindSweepChannels(rising_edge, falling_edge) Then Exit Sub
         Dim Meas_ID As New List(Of Integer)
         For i As Integer = 0 To falling_edge.Count - 1
             ' Midpoint between the two paired indexes, rounded down, so 150 and 200 give 175.

@@ -207,7 +207,7 @@ Partial Public Class Form1
                         If WP.GUI_AutoSave Then
 
                             'recording folder
-                            System_Filename = System_Filename_Rumpf & Format(NextAutoTransferBlock, "_Ev000") & System_Filename_Ext
+                            System_Filename = System_Filename_Rumpf & Format(NextAutoTransferBlock, "_000") & System_Filename_Ext
                             ' The index file is written only for selections above 0. Together with
                             ' the check above, selection 2 or more stops transfers in cyclic mode
                             ' unless the scope is shown.

@@ -36,13 +36,21 @@ Partial Public Class Form1
             param.DevEPS.Init = False
             param.DevEPS.Init_Finished = True
         End If
+        If param.DevLU.Init Then
+            param.DevLU.Init = False
+            LU_INIT(param)
+            param.DevLU.Init_Finished = True
+        End If
 
         If IsConnected(param.DevPM) Then
             SyncLiveData(param)
             SyncRequests(param)
             SyncRecording(param)
             SyncCalPDL(param)
-            If IsConnected(param.DevEPS) Then SyncMeasurements(param)
+            If IsConnected(param.DevEPS) Then
+                SyncMeasurements(param)
+                SyncSweeps(param)
+            End If
         End If
 
         param.BGW_RunTime = TimeSpan.FromTicks(Now.Ticks - t_start.Ticks)
@@ -137,6 +145,10 @@ Partial Public Class Form1
             Comm.WriteRegister(param.DevPM, 610, param.DeMod.ModulationDelay)
             param.DeMod.UpdatValues_Finish = True
         End If
+        If param.DeMod.ModDepth_Update Then
+            Comm.ReadRegister(param.DevPM, RegModulationDepth, DummyUShort)
+            param.DeMod.ModDepth = DummyUShort / 65536.0F
+        End If
     End Sub
 
     ''' <summary>Live values, sphere blocks and the state of the device.</summary>
@@ -168,6 +180,11 @@ Partial Public Class Form1
         UpdateSpeedDistribution(param)
         UpdatePowerDistribution(param)
     End Sub
+
+    ''' <summary>Modulation depth, a fraction of 2^16 (named nowhere else; beside 610/611/614).</summary>
+    Private Const RegModulationDepth As UShort = 612
+    ''' <summary>A write of 1 stores the user configuration in the flash memory (beside the dark current, 672-679).</summary>
+    Private Const RegStoreToFlash As UShort = 680
 
     ''' <summary>Set SOP references, power target, calibration.</summary>
     Private Sub SyncRequests(ByRef param As WorkParameters)
@@ -222,6 +239,17 @@ Partial Public Class Form1
             Comm.ReadMatrix(param.DevPM, Factory, &H6E)
             SetUserCalMatrix(param, Factory, 16)
         End If
+        If param.WriteCalToFlash Then
+            param.WriteCalToFlash = False
+            Comm.WriteRegister(param.DevPM, RegStoreToFlash, 1)
+        End If
+        If param.DevTest.ConfDUTDelay Then
+            ' No BNC delay, as for a reference measurement; the EPS switches its table states with
+            ' its trigger pulse, which starts the triggered recording.
+            param.DevTest.ConfDUTDelay = False
+            Comm.WriteRegister(param.DevPM, 739, 0)
+            If IsConnected(param.DevEPS) Then Comm.WriteRegister(param.DevEPS, 226, 3)
+        End If
     End Sub
 
     ''' <summary>Recording into the device memory, its status, and the memory transfers.</summary>
@@ -232,6 +260,7 @@ Partial Public Class Form1
             Comm.WriteRegister(param.DevPM, 714, param.RecPar.DUS_threshold)
             Comm.WriteRegister(param.DevPM, 716, param.RecPar.DUS_MinATE)
             Comm.SetMemoryPowerLeftShift(param.DevPM, param.RecPar.MemoryPowerLeftShift)
+            Comm.WriteRegister(param.DevPM, RegSetBlock, param.RecPar.MaxRearmBlocks)
             Comm.WriteRegister(param.DevPM, RegSDRAMTrigger, Trigger)
         End If
         If param.RecPar.MeasCancel Then
@@ -241,21 +270,31 @@ Partial Public Class Form1
 
         Comm.ReadRegister(param.DevPM, RegSDRAMTrigger, param.SDRAMActive)
         Comm.ReadRegister(param.DevPM, RegCurBlock, param.CurBlock_New)
-        Comm.ReadRegister(param.DevPM, CUShort(RegSDRAMCurrAddr), DummyUShort)
-        param.PM_CurAddr = DummyUShort
-        Comm.ReadRegister(param.DevPM, CUShort(RegSDRAMCurrAddr + 1), DummyUShort)
-        param.PM_CurAddr += CUInt(DummyUShort) << 16
+        ReadCurAddr(param)
 
         If param.OscLoadData Then
             param.OscLoadData = False
             Daten_laden_ts(param)
             param.OscLoadDataFinished = True
         End If
+        If param.CancelTransfer Then
+            ' "Stop Saving" drops the save still pending, also one whose transfer ran meanwhile.
+            param.CancelTransfer = False
+            param.OscLoadData = False
+            param.CurrentMemoryParameters.OscSaveData = False
+            param.CurrentMemoryParameters.OscSaveDataIndexFile = False
+        End If
         If param.CurrentMemoryParameters.OscSaveData Then
             param.CurrentMemoryParameters.OscSaveData = False
             SaveData_BGW(param.CurrentMemoryParameters)
             param.CurrentMemoryParameters.LastSavedIndex = param.CurrentMemoryParameters.DataMaxIndex
             param.FilesSaved += 1
+        End If
+        If param.CurrentMemoryParameters.OscSaveDataIndexFile Then
+            ' One line a saved block: its number, its recording time (UTC) and its data file.
+            Dim fp As FileParams = param.CurrentMemoryParameters
+            fp.OscSaveDataIndexFile = False
+            IO.File.AppendAllText(fp.OscSaveDataIndexFileFilename, param.FilesSaved & vbTab & New DateTime(CLng(fp.TimeStampRef_10ns \ 10UL), DateTimeKind.Utc).ToString("yyyy-MM-dd HH:mm:ss.fff") & vbTab & fp.OscSaveFilename & vbCrLf)
         End If
         If param.OscLoadSweepData Then
             param.OscLoadSweepData = False
@@ -269,24 +308,31 @@ Partial Public Class Form1
         End If
     End Sub
 
+    Private Sub ReadCurAddr(ByRef param As WorkParameters)
+        Comm.ReadRegister(param.DevPM, CUShort(RegSDRAMCurrAddr), DummyUShort)
+        param.PM_CurAddr = DummyUShort
+        Comm.ReadRegister(param.DevPM, CUShort(RegSDRAMCurrAddr + 1), DummyUShort)
+        param.PM_CurAddr += CUInt(DummyUShort) << 16
+    End Sub
+
     ''' <summary>
     ''' The measurement sequences with the EPS: each ends with its Finished flag when it
-    ''' succeeded, and gives the screens back (EnableUI) either way.
+    ''' succeeded and was not cancelled, and gives the screens back (EnableUI) either way.
     ''' </summary>
     Private Sub SyncMeasurements(ByRef param As WorkParameters)
         If param.DevTest.GenerateTable Then
             param.DevTest.GenerateTable = False
-            If MeasMuellerBGW(True, False, 1, True, param, False, 0, 0, False) >= 0 Then param.DevTest.GenerateTableFinished = True
+            If MeasMuellerBGW(True, False, 1, True, param, False, 0, 0, False) >= 0 And Not BGW.CancellationPending Then param.DevTest.GenerateTableFinished = True
             param.DevTest.EnableUI = True
         End If
         If param.DevTest.MeasREF Then
             param.DevTest.MeasREF = False
-            If MeasMuellerBGW(False, False, 1, True, param, True, 0, 0, False) >= 0 Then param.DevTest.MeasREFFinished = True
+            If MeasMuellerBGW(False, False, 1, True, param, True, 0, 0, False) >= 0 And Not BGW.CancellationPending Then param.DevTest.MeasREFFinished = True
             param.DevTest.EnableUI = True
         End If
         If param.DevTest.MeasDUT Then
             param.DevTest.MeasDUT = False
-            If MeasMuellerBGW(False, True, 1, True, param, True, 0, 0, False) >= 0 Then param.DevTest.MeasDUTFinished = True
+            If MeasMuellerBGW(False, True, 1, True, param, True, 0, 0, False) >= 0 And Not BGW.CancellationPending Then param.DevTest.MeasDUTFinished = True
             param.DevTest.EnableUI = True
         End If
         If param.DevTest.StopTable Then
@@ -299,6 +345,121 @@ Partial Public Class Form1
             If PDL_Extinction_messen(param) > 0 Then param.DevTest.MeasExtinctionFinished = True
             param.DevTest.EnableUI = True
         End If
+    End Sub
+
+    ''' <summary>
+    ''' The PMD sweeps (SweepLU1000 window): with the LU, or with a laser that the user steps, with
+    ''' blanking between its channels or with a step trigger. Each ends with its Finished flag when
+    ''' it was not cancelled, and gives the screens back.
+    ''' </summary>
+    Private Sub SyncSweeps(ByRef param As WorkParameters)
+        If param.DevTest.SweepLU1000Start Then
+            param.DevTest.SweepLU1000Start = False
+            If IsConnected(param.DevLU) Then
+                SweepLU1000Func(param)
+                If Not BGW.CancellationPending Then param.DevTest.SweepLU1000Finished = True
+            End If
+            param.DevTest.EnableUI = True
+        End If
+        If param.DevTest.SweepExtLaserStartTriggered Then
+            param.DevTest.SweepExtLaserStartTriggered = False
+            If RecordExtSweep(param, CUInt(param.DevTest.NumStatesInTable * param.DevTest.mFreqList.Count), False) Then param.DevTest.SweepExtLaserTriggeredFinished = True
+            param.DevTest.EnableUI = True
+        End If
+        If param.DevTest.SweepExtLaserStart Then
+            param.DevTest.SweepExtLaserStart = False
+            If RecordExtSweep(param, CUInt(2 ^ param.GUI_Memory_Exponent), True) Then param.DevTest.SweepExtLaserFinished = True
+            param.DevTest.EnableUI = True
+        End If
+        If param.DevTest.SweepExtLaserStartCalibration Then
+            param.DevTest.SweepExtLaserStartCalibration = False
+            If RecordExtSweep(param, CUInt(2 ^ param.GUI_Memory_Exponent), True) AndAlso CalibrateExtSweep(param) Then param.DevTest.SweepExtLaserCalibrationFinished = True
+            param.DevTest.EnableUI = True
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Records Samples samples from memory address 0 while the EPS runs its table, started as
+    ''' EPS_MeasTable starts a table measurement (608/593, 584 with the trigger input). Pulse: the
+    ''' EPS's own pulse (226 = 3) starts the table, which then runs on ("continuous waiting", 218),
+    ''' together with the recording; else each step trigger of the user's laser starts one run.
+    ''' Ends when 584 bit 0 clears, or on Cancel, and leaves the EPS in its default (226 = 2).
+    ''' </summary>
+    Private Function RecordExtSweep(ByRef param As WorkParameters, ByVal Samples As UInteger, ByVal Pulse As Boolean) As Boolean
+        BGW.ReportProgress(0, "Recording sweep...")
+        Comm.WriteRegister(param.DevEPS, 226, 2)
+        Comm.WriteRegister(param.DevPM, 608, CUShort(Samples And &HFFFFUI))
+        Comm.WriteRegister(param.DevPM, 593, CUShort(Samples >> 16))
+        Comm.WriteRegister(param.DevPM, 615, 0)
+        Comm.WriteRegister(param.DevPM, RegSDRAMTrigger, 33)
+        If Pulse Then Comm.WriteRegister(param.DevEPS, 226, 3)
+        Do
+            Thread.Sleep(10)
+            Comm.ReadRegister(param.DevPM, RegSDRAMTrigger, DummyUShort)
+        Loop While (DummyUShort And 1US) = 1 And Not BGW.CancellationPending
+        If BGW.CancellationPending Then Comm.WriteRegister(param.DevPM, RegSDRAMTrigger, 0)
+        Comm.WriteRegister(param.DevEPS, 226, 2)
+        ReadCurAddr(param)
+        Return Not BGW.CancellationPending
+    End Function
+
+    ''' <summary>
+    ''' Sweep calibration: the recording, loaded as Daten_laden_ts loads it; for each channel the
+    ''' Stokes vectors recorded between its edges give its PDL and DOP correction.
+    ''' </summary>
+    Private Function CalibrateExtSweep(ByRef param As WorkParameters) As Boolean
+        param.OscLoadStartAddr = 0
+        param.OscLoadStopAddr = param.PM_CurAddr - 1
+        param.OscLoadDataAppend = False
+        Daten_laden_ts(param)
+        Dim rising_edge As New List(Of Integer)
+        Dim falling_edge As New List(Of Integer)
+        If Not FindSweepChannels(rising_edge, falling_edge) Then Return False
+        Dim fp As FileParams = param.CurrentMemoryParameters
+        param.DevTest.CalPDL_PDLDkoppList.Clear()
+        param.DevTest.CalPDL_DEPkoppList.Clear()
+        For Channel As Integer = 0 To falling_edge.Count - 1
+            ' Power, and the Stokes parameters normalized to it (offset binary, 32768 = 0).
+            Dim Sout0 As New List(Of DenseVector)
+            For i As Integer = falling_edge(Channel) To rising_edge(Channel) - 1
+                Dim P As Double = fp.Data1(i)
+                Sout0.Add(New DenseVector({P, P * (fp.Data2(i) / 32768.0 - 1), P * (fp.Data3(i) / 32768.0 - 1), P * (fp.Data4(i) / 32768.0 - 1)}))
+            Next
+            Dim PDLDkopp As DenseMatrix = Nothing
+            Dim DEPkopp As DenseMatrix = Nothing
+            If MatrixAlgorithms.PDL0korr_measure_eval_n72_vect(Sout0, PDLDkopp, DEPkopp) <> 1 Then Return False
+            param.DevTest.CalPDL_PDLDkoppList.Add(PDLDkopp)
+            param.DevTest.CalPDL_DEPkoppList.Add(DEPkopp)
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The LU's registers that the code names nowhere else, chosen beside those it names: its
+    ''' identity text (0x44-0x53) and each laser's channel register (laser n × 128 + 48).
+    ''' </summary>
+    Private Const RegLuFirmware As UShort = &H34        ' BCD; 16 below the identity text, as on the polarimeter (640, 656)
+    Private Const RegLuNoOfLasers As UShort = &H35
+    Private Const LuLaserBlock As UShort = 128
+    Private Const LuMinFrequency As UShort = 49         ' THz × 100, as the polarimeter's 581
+    Private Const LuMaxFrequency As UShort = 50
+    Private Const LuStartFrequency As UShort = 51
+    Private Const LuGridSpacing As UShort = 52          ' 0.1 GHz units
+
+    ''' <summary>The LU's firmware, its lasers and each laser's frequency range and grid.</summary>
+    Private Sub LU_INIT(ByRef param As WorkParameters)
+        Comm.ReadRegister(param.DevLU, RegLuFirmware, param.LU_FirmwareBCD)
+        Comm.ReadRegister(param.DevLU, RegLuNoOfLasers, param.LU_NoOfLasers)
+        For i As Integer = 0 To param.LU_NoOfLasers - 1
+            Dim Block As UShort = CUShort((i + 1) * LuLaserBlock)
+            Comm.ReadRegister(param.DevLU, Block + LuMinFrequency, DummyUShort)
+            param.LU_MinFrequency(i) = DummyUShort / 100.0F
+            Comm.ReadRegister(param.DevLU, Block + LuMaxFrequency, DummyUShort)
+            param.LU_MaxFrequency(i) = DummyUShort / 100.0F
+            Comm.ReadRegister(param.DevLU, Block + LuStartFrequency, DummyUShort)
+            param.LU_StartFrequency(i) = DummyUShort / 100.0F
+            Comm.ReadRegister(param.DevLU, Block + LuGridSpacing, param.LU_CurrentGridSpacing(i))
+        Next
     End Sub
 
     ''' <summary>

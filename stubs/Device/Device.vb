@@ -3,7 +3,7 @@
 ' memory contents read from a seed file. It computes nothing a device computes: it stores writes,
 ' answers reads, and sends the bytes a transfer asks for.
 '
-'   mono DeviceStandIn.exe <ip> <seed file>
+'   mono DeviceStandIn.exe <ip> <seed file> [<seed file> ...]   (later entries win)
 '
 ' Seed file, one entry a line, # comments, numbers decimal or 0x hex:
 '   reg ADDR VALUE            initial register value
@@ -198,13 +198,13 @@ Public Class Device
     End Sub
 
     Public Shared Sub Main(args As String())
-        If args.Length <> 2 Then
-            Console.Error.WriteLine("usage: DeviceStandIn.exe <ip> <seed file>")
+        If args.Length < 2 Then
+            Console.Error.WriteLine("usage: DeviceStandIn.exe <ip> <seed file> [<seed file> ...]")
             Environment.Exit(2)
         End If
         Dim log As TextWriter = TextWriter.Synchronized(Console.Out)
         Console.Out.Flush()
-        Dim dev As New Device(File.ReadAllLines(args(1)), log)
+        Dim dev As New Device(args.Skip(1).SelectMany(Function(f) File.ReadAllLines(f)), log)
         dev.Listen(args(0))
     End Sub
 

@@ -1,0 +1,199 @@
+Imports System.IO
+
+''' <summary>The PMD sweeps of the sweep window, with the EPS and LU stand-ins.</summary>
+Public Class SweepTests
+    Implements IClassFixture(Of ConnectedPm)
+
+    Private ReadOnly Pm As ConnectedPm
+    ''' <summary>The program's own windows, on the UI thread.</summary>
+    Private ReadOnly Property Sweep As PM_GUI.SweepLU1000
+        Get
+            Return PM_GUI.My.MyProject.Forms.SweepLU1000
+        End Get
+    End Property
+
+    Private ReadOnly Property Result As PM_GUI.ResultForm
+        Get
+            Return PM_GUI.My.MyProject.Forms.ResultForm
+        End Get
+    End Property
+
+    Public Sub New(pm As ConnectedPm)
+        Me.Pm = pm
+    End Sub
+
+    ''' <summary>Connects the EPS, generates the 14-state table and opens the sweep window.</summary>
+    Private Sub OpenSweepWindow(form As PM_GUI.Form1)
+        MeasurementTests.ConnectEps(form)
+        For k As Integer = 0 To 13
+            SetSample(k, 30000, k)
+        Next
+        Pm.Dev.Device.Status(584) = 0
+        Ui.Click(form.Button_Mueller_GEN)
+        Ui.WaitFor(Function() form.Button_Sweep_LU1000.Enabled And form.TabControl.Enabled, "the table", 120)
+        Ui.Click(form.Button_Sweep_LU1000)
+    End Sub
+
+    ''' <summary>Closes the sweep and result windows, so that the next test opens them anew.</summary>
+    Private Sub CloseSweepWindow(form As PM_GUI.Form1)
+        Result.Close()
+        Sweep.Close()
+        MeasurementTests.DisconnectEps(form)
+        Pm.Dev.Device.Status.Remove(584)
+        Pm.Dev.Device.Status.Remove(588)
+    End Sub
+
+    ''' <summary>Memory sample addr: the given power and the table's state k mod 14.</summary>
+    Private Sub SetSample(addr As Integer, power As UShort, k As Integer)
+        Dim s As Double() = MeasurementTests.SpreadSop(k Mod 14)
+        Pm.Dev.Device.Samples(CUInt(addr)) = {power, CUShort(32768 + 16384 * s(0)), CUShort(32768 + 16384 * s(1)), CUShort(32768 + 16384 * s(2))}
+    End Sub
+
+    ''' <summary>
+    ''' A recording with blanking: the laser lit before the sweep (28 samples), then for each of
+    ''' three channels 14 blanked samples and 42 lit ones; sample k holds table state k mod 14.
+    ''' </summary>
+    Private Sub SeedBlankingRecording()
+        For k As Integer = 0 To 195
+            SetSample(k, If(k >= 28 AndAlso (k - 28) Mod 56 < 14, 1000US, 30000US), k)
+        Next
+        Pm.Dev.Device.Status(588) = 196
+    End Sub
+
+    Private Sub ConnectLu()
+        Ui.WaitFor(Function() Sweep.ComboBox_LU_List.Items.Count >= 2, "the LU list")
+        Sweep.ComboBox_LU_List.Text = "127.0.0.28"
+        Ui.Click(Sweep.Button_LU_Connect)
+        Ui.WaitFor(Function() Sweep.GroupBoxSweepSettings.Enabled, "the LU's settings")
+    End Sub
+
+    Private Sub DisconnectLu()
+        Ui.Click(Sweep.Button_LU_Connect)
+        Ui.WaitFor(Function() Sweep.Button_LU_Connect.Text = "USB/LAN Connect", "the LU disconnection")
+    End Sub
+
+    <Fact>
+    Public Sub LuConnectShowsItsLasersAndEnablesTheSettings()
+        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test"),
+              lu As New DeviceRunner("127.0.0.28", File.ReadAllLines("../../../../stubs/Device/lu.seed"))
+            Ui.Run(Sub()
+                       Dim form = Pm.Form
+                       OpenSweepWindow(form)
+                       ConnectLu()
+                       Dim text As String = Sweep.RichTextBox1.Text
+                       Assert.Contains("Device Firmware Version: 1.0.2.0", text)
+                       Assert.Contains("2 Laser(s) installed.", text)
+                       Assert.Contains("Start Frequency: 191.35 THz", text)
+                       Assert.Contains("Grid Spacing: 050.00 GHz", text)
+                       Assert.Contains("Max. Channel Nr.: 96", text)
+                       Assert.Equal(96D, Sweep.NumericUpDownLastChannel.Value)
+                       DisconnectLu()
+                       CloseSweepWindow(form)
+                   End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LuReferenceThenDutSweepShowsTheDgd()
+        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test"),
+              lu As New DeviceRunner("127.0.0.28", File.ReadAllLines("../../../../stubs/Device/lu.seed"))
+            Ui.Run(Sub()
+                       Dim form = Pm.Form
+                       OpenSweepWindow(form)
+                       ConnectLu()
+                       Sweep.NumericUpDownLastChannel.Value = 3
+                       Sweep.NumericUpDownPauseTime.Value = Sweep.NumericUpDownPauseTime.Minimum
+                       Ui.Click(Sweep.ButtonSweepREF)
+                       Ui.WaitFor(Function() Sweep.ButtonSweepDUT.Enabled And Sweep.Enabled, "the reference sweep", 60)
+                       Assert.Equal(3, form.WP.DevTest.mRefArr.Count)
+                       Ui.Click(Sweep.ButtonSweepDUT)
+                       Ui.WaitFor(Function() Result.Visible, "the result", 60)
+                       Assert.Contains("DGD [s]:", Result.RichTextBox1.Text)
+                       Assert.Equal({191.35, 191.4, 191.45}, form.WP.DevTest.mFreqList.Select(Function(f) Math.Round(f, 4)))
+                       ' The LU was stepped through its channels and put back on its own.
+                       Assert.Contains("W 176 = 3", lu.Log.ToString())
+                       Assert.Equal(1, lu.Device.Registers(176))
+                       DisconnectLu()
+                       CloseSweepWindow(form)
+                   End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExternalSweepWithBlankingFindsTheChannelsAndShowsTheDgd()
+        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
+            Ui.Run(Sub()
+                       Dim form = Pm.Form
+                       OpenSweepWindow(form)
+                       SeedBlankingRecording()
+                       Sweep.RadioButtonExt.Checked = True
+                       Sweep.RadioButtonLaserWithBlanking.Checked = True
+                       Sweep.NumericExtChannels.Value = 3
+                       Dim before As Integer = eps.Log.ToString().Length
+                       Ui.Click(Sweep.ButtonExtSweepREF)
+                       Ui.WaitFor(Function() Sweep.ButtonExtSweepDUT.Enabled And Sweep.Enabled, "the reference sweep", 60)
+                       Assert.Equal(3, form.WP.DevTest.mRefArr.Count)
+                       ' The EPS's pulse started the table with the recording; the EPS is left in its default.
+                       Assert.Contains("W 226 = 3", eps.Log.ToString().Substring(before))
+                       Assert.Equal(2, eps.Device.Registers(226))
+                       Ui.Click(Sweep.ButtonExtSweepDUT)
+                       Ui.WaitFor(Function() Result.Visible, "the result", 60)
+                       Assert.Contains("DGD [s]:", Result.RichTextBox1.Text)
+                       Assert.Equal(3, form.WP.DevTest.mMuellerList.Count)
+                       CloseSweepWindow(form)
+                   End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExternalSweepWithStepTriggerTakesOneTableRunAChannel()
+        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
+            Ui.Run(Sub()
+                       Dim form = Pm.Form
+                       OpenSweepWindow(form)
+                       For k As Integer = 0 To 41
+                           SetSample(k, 30000, k)
+                       Next
+                       Pm.Dev.Device.Status(588) = 42
+                       Sweep.RadioButtonExt.Checked = True
+                       Sweep.RadioButtonLaserWithStepTrigger.Checked = True
+                       Sweep.NumericExtChannels.Value = 3
+                       Dim before As Integer = eps.Log.ToString().Length
+                       Ui.Click(Sweep.ButtonExtSweepREF)
+                       Ui.WaitFor(Function() Sweep.ButtonExtSweepDUT.Enabled And Sweep.Enabled, "the reference sweep", 60)
+                       ' No pulse of the EPS's own: the laser's step triggers start the table.
+                       Assert.DoesNotContain("W 226 = 3", eps.Log.ToString().Substring(before))
+                       ' 3 channels × 14 states are asked of the polarimeter.
+                       Assert.Equal(42, Pm.Dev.Device.Registers(608))
+                       Ui.Click(Sweep.ButtonExtSweepDUT)
+                       Ui.WaitFor(Function() Result.Visible, "the result", 60)
+                       Assert.Equal(3, form.WP.DevTest.mMuellerList.Count)
+                       CloseSweepWindow(form)
+                   End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SweepCalibrationIsSavedAndLoadsBack()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "pmgui-sweepcal-" & Guid.NewGuid().ToString("N") & ".m")
+        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
+            Ui.Run(Sub()
+                       Dim form = Pm.Form
+                       OpenSweepWindow(form)
+                       SeedBlankingRecording()
+                       Sweep.RadioButtonExt.Checked = True
+                       Sweep.NumericExtChannels.Value = 3
+                       Ui.FileDialogAnswers.Enqueue(file)
+                       Ui.Click(Sweep.ButtonRunSweepCalibration)
+                       Ui.WaitFor(Function() IO.File.Exists(file) And Sweep.Enabled, "the saved calibration", 60)
+                       Ui.MessageBoxes.Clear()
+                       Ui.FileDialogAnswers.Enqueue(file)
+                       Ui.Click(Sweep.ButtonLoadSweepCalibration)
+                       Assert.Equal("Result of calibration file parsing: " & vbCr & "Number of Frequencies: 3" & vbCr & "Number of PDLDkorr Matrices: 3" & vbCr & "Number of DEPkorr Matrices: 3", Ui.MessageBoxes.Single())
+                       CloseSweepWindow(form)
+                   End Sub)
+        End Using
+        IO.File.Delete(file)
+    End Sub
+
+End Class
