@@ -8,10 +8,15 @@ Public Class MeasurementTests
         Me.Pm = pm
         ' The 14 output states of a table: power 30000, Stokes vectors spread over the sphere.
         For k As Integer = 0 To 13
-            Dim s As Double() = SpreadSop(k)
-            pm.Dev.Device.Samples(CUInt(k)) = {30000US, CUShort(32768 + 16384 * s(0)), CUShort(32768 + 16384 * s(1)), CUShort(32768 + 16384 * s(2))}
+            pm.Dev.Device.Samples(CUInt(k)) = Sample(30000, k)
         Next
     End Sub
+
+    ''' <summary>A memory sample: the given power and table state k mod 14, offset binary.</summary>
+    Public Shared Function Sample(power As UShort, k As Integer) As UShort()
+        Dim s As Double() = SpreadSop(k Mod 14)
+        Return {power, CUShort(32768 + 16384 * s(0)), CUShort(32768 + 16384 * s(1)), CUShort(32768 + 16384 * s(2))}
+    End Function
 
     ''' <summary>The k-th of 14 unit Stokes vectors spread evenly over the sphere.</summary>
     Public Shared Function SpreadSop(k As Integer) As Double()

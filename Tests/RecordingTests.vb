@@ -43,7 +43,7 @@ Public Class RecordingTests
                    Dim y As List(Of Double) = CType(spectrum.GetType().GetField("Y", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(spectrum), List(Of Double))
                    Assert.Equal(8, y.IndexOf(y.Max()))
                    fft.Hide()
-                   scope.Hide()
+                   scope.Close()
                End Sub)
     End Sub
 
@@ -70,7 +70,7 @@ Public Class RecordingTests
                        Pm.Form.WP.CurrentMemoryParameters = recorded
                        scope.RadioButtonMemory.Checked = True
                    Next
-                   scope.Hide()
+                   scope.Close()
                End Sub)
     End Sub
 
@@ -129,7 +129,7 @@ Public Class RecordingTests
                    Assert.Equal(1023, form.WP.CurrentMemoryParameters.DataMaxIndex)
                    Assert.Equal(CUShort(100 + 50), form.WP.CurrentMemoryParameters.Data1(50))
                    scope.RadioButtonMemory.Checked = True
-                   scope.Hide()
+                   scope.Close()
                    form.ComboBoxSaveIndexFile.SelectedIndex = 0
                    form.RadioButtonNormal.Checked = True
                    form.RadioButtonExtGateTrig0.Checked = True

@@ -26,7 +26,7 @@ Public Class SweepTests
     Private Sub OpenSweepWindow(form As PM_GUI.Form1)
         MeasurementTests.ConnectEps(form)
         For k As Integer = 0 To 13
-            SetSample(k, 30000, k)
+            Pm.Dev.Device.Samples(CUInt(k)) = MeasurementTests.Sample(30000, k)
         Next
         Pm.Dev.Device.Status(584) = 0
         Ui.Click(form.Button_Mueller_GEN)
@@ -43,21 +43,13 @@ Public Class SweepTests
         Pm.Dev.Device.Status.Remove(588)
     End Sub
 
-    ''' <summary>Memory sample addr: the given power and the table's state k mod 14.</summary>
-    Private Sub SetSample(addr As Integer, power As UShort, k As Integer)
-        Dim s As Double() = MeasurementTests.SpreadSop(k Mod 14)
-        Pm.Dev.Device.Samples(CUInt(addr)) = {power, CUShort(32768 + 16384 * s(0)), CUShort(32768 + 16384 * s(1)), CUShort(32768 + 16384 * s(2))}
-    End Sub
-
-    ''' <summary>
-    ''' A recording with blanking: the laser lit before the sweep (28 samples), then for each of
-    ''' three channels 14 blanked samples and 42 lit ones; sample k holds table state k mod 14.
-    ''' </summary>
+    ''' <summary>The recording with blanking that stubs/Device/sweep.seed holds (3 channels).</summary>
     Private Sub SeedBlankingRecording()
-        For k As Integer = 0 To 195
-            SetSample(k, If(k >= 28 AndAlso (k - 28) Mod 56 < 14, 1000US, 30000US), k)
+        Dim seed As New DeviceStandIn.Device(File.ReadAllLines("../../../../stubs/Device/sweep.seed"), TextWriter.Null)
+        For Each sample In seed.Samples
+            Pm.Dev.Device.Samples(sample.Key) = sample.Value
         Next
-        Pm.Dev.Device.Status(588) = 196
+        Pm.Dev.Device.Status(588) = seed.Status(588)
     End Sub
 
     Private Sub ConnectLu()
@@ -72,14 +64,23 @@ Public Class SweepTests
         Ui.WaitFor(Function() Sweep.Button_LU_Connect.Text = "USB/LAN Connect", "the LU disconnection")
     End Sub
 
-    <Fact>
-    Public Sub LuConnectShowsItsLasersAndEnablesTheSettings()
+    ''' <summary>Runs body with the sweep window open and the LU stand-in (lu.seed) connected.</summary>
+    Private Sub WithLu(body As Action(Of PM_GUI.Form1, DeviceRunner))
         Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test"),
               lu As New DeviceRunner("127.0.0.28", File.ReadAllLines("../../../../stubs/Device/lu.seed"))
             Ui.Run(Sub()
-                       Dim form = Pm.Form
-                       OpenSweepWindow(form)
+                       OpenSweepWindow(Pm.Form)
                        ConnectLu()
+                       body(Pm.Form, lu)
+                       DisconnectLu()
+                       CloseSweepWindow(Pm.Form)
+                   End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LuConnectShowsItsLasersAndEnablesTheSettings()
+        WithLu(Sub(form, lu)
                        Dim text As String = Sweep.RichTextBox1.Text
                        Assert.Contains("Device Firmware Version: 1.0.2.0", text)
                        Assert.Contains("2 Laser(s) installed.", text)
@@ -87,20 +88,12 @@ Public Class SweepTests
                        Assert.Contains("Grid Spacing: 050.00 GHz", text)
                        Assert.Contains("Max. Channel Nr.: 96", text)
                        Assert.Equal(96D, Sweep.NumericUpDownLastChannel.Value)
-                       DisconnectLu()
-                       CloseSweepWindow(form)
                    End Sub)
-        End Using
     End Sub
 
     <Fact>
     Public Sub LuReferenceThenDutSweepShowsTheDgd()
-        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test"),
-              lu As New DeviceRunner("127.0.0.28", File.ReadAllLines("../../../../stubs/Device/lu.seed"))
-            Ui.Run(Sub()
-                       Dim form = Pm.Form
-                       OpenSweepWindow(form)
-                       ConnectLu()
+        WithLu(Sub(form, lu)
                        Sweep.NumericUpDownLastChannel.Value = 3
                        Sweep.NumericUpDownPauseTime.Value = Sweep.NumericUpDownPauseTime.Minimum
                        Ui.Click(Sweep.ButtonSweepREF)
@@ -113,10 +106,7 @@ Public Class SweepTests
                        ' The LU was stepped through its channels and put back on its own.
                        Assert.Contains("W 176 = 3", lu.Log.ToString())
                        Assert.Equal(1, lu.Device.Registers(176))
-                       DisconnectLu()
-                       CloseSweepWindow(form)
                    End Sub)
-        End Using
     End Sub
 
     <Fact>
@@ -152,7 +142,7 @@ Public Class SweepTests
                        Dim form = Pm.Form
                        OpenSweepWindow(form)
                        For k As Integer = 0 To 41
-                           SetSample(k, 30000, k)
+                           Pm.Dev.Device.Samples(CUInt(k)) = MeasurementTests.Sample(30000, k)
                        Next
                        Pm.Dev.Device.Status(588) = 42
                        Sweep.RadioButtonExt.Checked = True
