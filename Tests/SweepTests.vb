@@ -43,9 +43,9 @@ Public Class SweepTests
         Pm.Dev.Device.Status.Remove(588)
     End Sub
 
-    ''' <summary>The recording with blanking that stubs/Device/sweep.seed holds (3 channels).</summary>
-    Private Sub SeedBlankingRecording()
-        Dim seed As New DeviceStandIn.Device(File.ReadAllLines("../../../../stubs/Device/sweep.seed"), TextWriter.Null)
+    ''' <summary>A recording of 3 channels that a seed in stubs/Device holds (sweep.seed: with blanking).</summary>
+    Private Sub SeedRecording(Optional name As String = "sweep.seed")
+        Dim seed As New DeviceStandIn.Device(File.ReadAllLines("../../../../stubs/Device/" & name), TextWriter.Null)
         For Each sample In seed.Samples
             Pm.Dev.Device.Samples(sample.Key) = sample.Value
         Next
@@ -115,7 +115,7 @@ Public Class SweepTests
             Ui.Run(Sub()
                        Dim form = Pm.Form
                        OpenSweepWindow(form)
-                       SeedBlankingRecording()
+                       SeedRecording()
                        Sweep.RadioButtonExt.Checked = True
                        Sweep.RadioButtonLaserWithBlanking.Checked = True
                        Sweep.NumericExtChannels.Value = 3
@@ -141,10 +141,7 @@ Public Class SweepTests
             Ui.Run(Sub()
                        Dim form = Pm.Form
                        OpenSweepWindow(form)
-                       For k As Integer = 0 To 41
-                           Pm.Dev.Device.Samples(CUInt(k)) = MeasurementTests.Sample(30000, k)
-                       Next
-                       Pm.Dev.Device.Status(588) = 42
+                       SeedRecording("steptrigger.seed")
                        Sweep.RadioButtonExt.Checked = True
                        Sweep.RadioButtonLaserWithStepTrigger.Checked = True
                        Sweep.NumericExtChannels.Value = 3
@@ -153,8 +150,12 @@ Public Class SweepTests
                        Ui.WaitFor(Function() Sweep.ButtonExtSweepDUT.Enabled And Sweep.Enabled, "the reference sweep", 60)
                        ' No pulse of the EPS's own: the laser's step triggers start the table.
                        Assert.DoesNotContain("W 226 = 3", eps.Log.ToString().Substring(before))
-                       ' 3 channels × 14 states are asked of the polarimeter.
-                       Assert.Equal(42, Pm.Dev.Device.Registers(608))
+                       ' 3 channels × (trigger record + 14 states) are asked of the polarimeter.
+                       Assert.Equal(45, Pm.Dev.Device.Registers(608))
+                       ' Channel c's matrix holds its states in order, from the record after its trigger record.
+                       For c As Integer = 0 To 2
+                           Assert.Equal(Enumerable.Range(0, 14).Select(Function(s) 30000.0 + 100 * c + s), form.WP.DevTest.mRefArr(c).Row(0))
+                       Next
                        Ui.Click(Sweep.ButtonExtSweepDUT)
                        Ui.WaitFor(Function() Result.Visible, "the result", 60)
                        Assert.Equal(3, form.WP.DevTest.mMuellerList.Count)
@@ -170,12 +171,13 @@ Public Class SweepTests
             Ui.Run(Sub()
                        Dim form = Pm.Form
                        OpenSweepWindow(form)
-                       SeedBlankingRecording()
+                       SeedRecording()
                        Sweep.RadioButtonExt.Checked = True
                        Sweep.NumericExtChannels.Value = 3
                        Ui.FileDialogAnswers.Enqueue(file)
                        Ui.Click(Sweep.ButtonRunSweepCalibration)
                        Ui.WaitFor(Function() IO.File.Exists(file) And Sweep.Enabled, "the saved calibration", 60)
+                       Assert.Contains("%Board temperature: " & 27.0.ToString("0.00") & " °C", IO.File.ReadAllText(file))
                        Ui.MessageBoxes.Clear()
                        Ui.FileDialogAnswers.Enqueue(file)
                        Ui.Click(Sweep.ButtonLoadSweepCalibration)

@@ -10,7 +10,7 @@ Public Class ConnectedPm
         "reg 709 511" & vbLf & "reg 598 18" & vbLf & "reg 748 9" & vbLf & "reg 750 9" & vbLf & "reg 697 768" & vbLf &
         "reg 522 12" & vbLf & "reg 523 32768" & vbLf & "reg 705 12" & vbLf & "reg 706 32768" & vbLf & "reg 536 32768" & vbLf &
         "reg 540 49152" & vbLf & "reg 541 32768" & vbLf & "reg 542 16384" & vbLf & "frame 0 12 01" & vbLf & "frame 1 16384 " & New String("0"c, 20) & "0001" & vbLf & "frame 1 0 " & New String("0"c, 20) & "0002" & vbLf & "frame 2 0 " & New String("0"c, 28) & "0007" & vbLf & "reg 537 52429" & vbLf & "reg 538 58982" & vbLf & "reg 539 32768" & vbLf &
-        "reg 614 1" & vbLf & "reg 612 22282" & vbLf & "reg 672 101" & vbLf & "reg 673 102" & vbLf & "reg 674 103" & vbLf & "reg 675 104" & vbLf &
+        "reg 614 1" & vbLf & "reg 612 22282" & vbLf & "reg 933 432" & vbLf & "reg 672 101" & vbLf & "reg 673 102" & vbLf & "reg 674 103" & vbLf & "reg 675 104" & vbLf &
         String.Join(vbLf, Enumerable.Range(560, 16).Select(Function(a) "reg " & a & " " & If((a - 560) Mod 5 = 0, 32868 + 100 * ((a - 560) \ 5), 32768))) & vbLf & "reg 576 14"
 
     Public ReadOnly Dev As New DeviceRunner("127.0.0.21", Seed)

@@ -302,8 +302,8 @@ Partial Public Class Form1
             param.OscLoadSweepDataFinished = True
         End If
         If param.OscLoadSweepDataTriggered Then
-            param.OscLoadSweepDataTriggered = False
             Daten_laden_ts(param)
+            param.OscLoadSweepDataTriggered = False
             param.OscLoadSweepDataTriggeredFinished = True
         End If
     End Sub
@@ -363,7 +363,7 @@ Partial Public Class Form1
         End If
         If param.DevTest.SweepExtLaserStartTriggered Then
             param.DevTest.SweepExtLaserStartTriggered = False
-            If RecordExtSweep(param, CUInt(param.DevTest.NumStatesInTable * param.DevTest.mFreqList.Count), False) Then param.DevTest.SweepExtLaserTriggeredFinished = True
+            If RecordExtSweep(param, CUInt((param.DevTest.NumStatesInTable + 1) * param.DevTest.mFreqList.Count), False) Then param.DevTest.SweepExtLaserTriggeredFinished = True
             param.DevTest.EnableUI = True
         End If
         If param.DevTest.SweepExtLaserStart Then
@@ -431,6 +431,8 @@ Partial Public Class Form1
             param.DevTest.CalPDL_PDLDkoppList.Add(PDLDkopp)
             param.DevTest.CalPDL_DEPkoppList.Add(DEPkopp)
         Next
+        param.DevTest.CalTempDegrees = param.PM_CurrentTemperature
+        param.DevTest.CalFreqTHz = param.GUI_FreqSel / 100.0
         Return True
     End Function
 
@@ -497,6 +499,8 @@ Partial Public Class Form1
         If Choice = DialogResult.OK AndAlso MatrixAlgorithms.PDL0korr_measure_eval_n72_vect(param.DevTest.CalPDL_Sout0, PDLDkopp, DEPkopp) = 1 Then
             If param.DevTest.CalPDL_PDL Then param.DevTest.CalPDL_PDLDkopp = PDLDkopp
             If param.DevTest.CalPDL_DOP Then param.DevTest.CalPDL_DEPkopp = DEPkopp
+            param.DevTest.CalTempDegrees = param.PM_CurrentTemperature
+            param.DevTest.CalFreqTHz = param.GUI_FreqSel / 100.0
         End If
         param.DevTest.EnableUI = True
     End Sub
