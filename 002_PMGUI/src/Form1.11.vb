@@ -512,6 +512,13 @@ Partial Public Class Form1
         ProgressChangedPumping = True
         Application.DoEvents()
         ProgressChangedPumping = False
+        ' The main window closed within that DoEvents, which then also took the quit message that
+        ' the closing posted (under Mono). It is posted again, no longer to the main window, whose
+        ' handle is gone, so that it reaches the message loop and the program ends.
+        If IsDisposed Then
+            My.Application.ApplicationContext.MainForm = Nothing
+            Application.ExitThread()
+        End If
 
     End Sub
 
