@@ -154,7 +154,7 @@ Public Class SweepTests
                        Assert.Equal(45, Pm.Dev.Device.Registers(608))
                        ' Channel c's matrix holds its states in order, from the record after its trigger record.
                        For c As Integer = 0 To 2
-                           Assert.Equal(Enumerable.Range(0, 14).Select(Function(s) 30000.0 + 100 * c + s), form.WP.DevTest.mRefArr(c).Row(0))
+                           Assert.Equal(Enumerable.Range(30000 + 100 * c, 14).Select(Function(word) CDbl(word)), form.WP.DevTest.mRefArr(c).Row(0))
                        Next
                        Ui.Click(Sweep.ButtonExtSweepDUT)
                        Ui.WaitFor(Function() Result.Visible, "the result", 60)
