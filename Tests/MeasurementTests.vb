@@ -25,23 +25,24 @@ Public Class MeasurementTests
         Return {Math.Sin(theta) * Math.Cos(phi), Math.Sin(theta) * Math.Sin(phi), Math.Cos(theta)}
     End Function
 
-    Public Shared Sub ConnectEps(form As PM_GUI.Form1)
-        form.ComboBox_EPS_List.Text = "127.0.0.26"
-        Ui.Click(form.Button_EPS_Connect)
-        Ui.WaitFor(Function() form.Button_EPS_Connect.Text = "Disconnect", "the EPS connection")
-    End Sub
-
-    Public Shared Sub DisconnectEps(form As PM_GUI.Form1)
-        Ui.Click(form.Button_EPS_Connect)
-        Ui.WaitFor(Function() form.Button_EPS_Connect.Text = "USB/LAN Connect", "the EPS disconnection")
+    ''' <summary>Runs body on the UI thread with the EPS stand-in (127.0.0.26) connected on the screen.</summary>
+    Public Shared Sub WithEps(pm As ConnectedPm, body As Action(Of PM_GUI.Form1, DeviceRunner))
+        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
+            Ui.Run(Sub()
+                       Dim form = pm.Form
+                       form.ComboBox_EPS_List.Text = "127.0.0.26"
+                       Ui.Click(form.Button_EPS_Connect)
+                       Ui.WaitFor(Function() form.Button_EPS_Connect.Text = "Disconnect", "the EPS connection")
+                       body(form, eps)
+                       Ui.Click(form.Button_EPS_Connect)
+                       Ui.WaitFor(Function() form.Button_EPS_Connect.Text = "USB/LAN Connect", "the EPS disconnection")
+                   End Sub)
+        End Using
     End Sub
 
     <Fact>
     Public Sub MuellerMatrixOfAnIdenticalDutIsTheIdentity()
-        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
-            Ui.Run(Sub()
-                       Dim form = Pm.Form
-                       ConnectEps(form)
+        WithEps(Pm, Sub(form, eps)
                        ' The device ends each table measurement at once (584 bit 0 clear).
                        Pm.Dev.Device.Status(584) = 0
                        Ui.Click(form.Button_Mueller_GEN)
@@ -57,18 +58,13 @@ Public Class MeasurementTests
                        Ui.Click(form.Button_Table_Stop)
                        Ui.WaitFor(Function() eps.Device.Registers(229) = 0, "the table stop")
                        Assert.False(form.Button_Mueller_REF.Enabled)
-                       DisconnectEps(form)
                        Pm.Dev.Device.Status.Remove(584)
                    End Sub)
-        End Using
     End Sub
 
     <Fact>
     Public Sub CancelledReferenceDoesNotOfferTheDutMeasurement()
-        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
-            Ui.Run(Sub()
-                       Dim form = Pm.Form
-                       ConnectEps(form)
+        WithEps(Pm, Sub(form, eps)
                        ' Without BNC sync the reference takes a second a state.
                        form.CheckBoxSyncBNC1.Checked = False
                        Dim states As Integer = form.ComboBoxIStates.SelectedIndex
@@ -82,59 +78,42 @@ Public Class MeasurementTests
                        Assert.False(form.Button_Mueller_DUT.Enabled)
                        form.CheckBoxSyncBNC1.Checked = True
                        form.ComboBoxIStates.SelectedIndex = states
-                       DisconnectEps(form)
                    End Sub)
-        End Using
     End Sub
 
     <Fact>
     Public Sub DelayMeasurementSetupZeroesTheBncDelayAndLetsTheEpsTrigger()
-        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
-            Ui.Run(Sub()
-                       Dim form = Pm.Form
-                       ConnectEps(form)
+        WithEps(Pm, Sub(form, eps)
                        Pm.Dev.Device.Registers(739) = 77
                        Ui.Click(form.ButtonDUTDelayMeas)
                        Ui.WaitFor(Function() eps.Device.Registers(226) = 3, "the EPS trigger mode")
                        Assert.Equal(0, Pm.Dev.Device.Registers(739))
                        form.RadioButtonNormal.Checked = True
                        form.RadioButtonExtGateTrig0.Checked = True
-                       DisconnectEps(form)
                    End Sub)
-        End Using
     End Sub
 
     <Fact>
     Public Sub ReferenceMeasurementWithoutTheTriggerTimesOut()
-        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
-            Ui.Run(Sub()
-                       Dim form = Pm.Form
-                       ConnectEps(form)
+        WithEps(Pm, Sub(form, eps)
                        ' 584 bit 0 stays set: the device never sees the EPS trigger.
                        Ui.MessageBoxes.Clear()
                        Ui.Click(form.Button_Mueller_REF)
                        Ui.WaitFor(Function() form.TabControl.Enabled And Ui.MessageBoxes.Count > 0, "the timeout")
                        Assert.Equal("Timeout reached. Check BNC cable.", Ui.MessageBoxes(0))
-                       DisconnectEps(form)
                    End Sub)
-        End Using
     End Sub
 
     <Fact>
     Public Sub ExtinctionMethodFindsMaximumAndMinimumPower()
-        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
-            Ui.Run(Sub()
-                       Dim form = Pm.Form
-                       ConnectEps(form)
+        WithEps(Pm, Sub(form, eps)
                        Ui.MessageBoxes.Clear()
                        Ui.Click(form.Button_Extinction_PDL_Measurement)
                        Ui.WaitFor(Function() Ui.MessageBoxes.Count > 0, "the PDL evaluation", 60)
                        Assert.Contains("Max. Power: 012.50 µW", Ui.MessageBoxes(0))
                        Assert.Contains("Min. Power: 012.50 µW", Ui.MessageBoxes(0))
                        Assert.Contains("PDL = 0 dB", Ui.MessageBoxes(0))
-                       DisconnectEps(form)
                    End Sub)
-        End Using
     End Sub
 
 End Class

@@ -22,34 +22,42 @@ Public Class SweepTests
         Me.Pm = pm
     End Sub
 
-    ''' <summary>Connects the EPS, generates the 14-state table and opens the sweep window.</summary>
-    Private Sub OpenSweepWindow(form As PM_GUI.Form1)
-        MeasurementTests.ConnectEps(form)
-        For k As Integer = 0 To 13
-            Pm.Dev.Device.Samples(CUInt(k)) = MeasurementTests.Sample(30000, k)
-        Next
-        Pm.Dev.Device.Status(584) = 0
-        Ui.Click(form.Button_Mueller_GEN)
-        Ui.WaitFor(Function() form.Button_Sweep_LU1000.Enabled And form.TabControl.Enabled, "the table", 120)
-        Ui.Click(form.Button_Sweep_LU1000)
+    ''' <summary>
+    ''' Runs body with the EPS connected, the 14-state table generated and the sweep window open;
+    ''' then closes the sweep and result windows, so that the next test opens them anew.
+    ''' </summary>
+    Private Sub WithSweepWindow(body As Action(Of PM_GUI.Form1, DeviceRunner))
+        MeasurementTests.WithEps(Pm, Sub(form, eps)
+                                         For k As Integer = 0 To 13
+                                             Pm.Dev.Device.Samples(CUInt(k)) = MeasurementTests.Sample(30000, k)
+                                         Next
+                                         Pm.Dev.Device.Status(584) = 0
+                                         Ui.Click(form.Button_Mueller_GEN)
+                                         Ui.WaitFor(Function() form.Button_Sweep_LU1000.Enabled And form.TabControl.Enabled, "the table", 120)
+                                         Ui.Click(form.Button_Sweep_LU1000)
+                                         body(form, eps)
+                                         Result.Close()
+                                         Sweep.Close()
+                                         Pm.Dev.Device.Status.Remove(584)
+                                         Pm.Dev.Device.Status.Remove(588)
+                                     End Sub)
     End Sub
 
-    ''' <summary>Closes the sweep and result windows, so that the next test opens them anew.</summary>
-    Private Sub CloseSweepWindow(form As PM_GUI.Form1)
-        Result.Close()
-        Sweep.Close()
-        MeasurementTests.DisconnectEps(form)
-        Pm.Dev.Device.Status.Remove(584)
-        Pm.Dev.Device.Status.Remove(588)
-    End Sub
-
-    ''' <summary>A recording of 3 channels that a seed in stubs/Device holds (sweep.seed: with blanking).</summary>
-    Private Sub SeedRecording(Optional name As String = "sweep.seed")
-        Dim seed As New DeviceStandIn.Device(File.ReadAllLines("../../../../stubs/Device/" & name), TextWriter.Null)
-        For Each sample In seed.Samples
-            Pm.Dev.Device.Samples(sample.Key) = sample.Value
-        Next
-        Pm.Dev.Device.Status(588) = seed.Status(588)
+    ''' <summary>
+    ''' Runs body with the sweep window on "Other laser", 3 channels, and the polarimeter holding the
+    ''' recording of 3 channels of a seed in stubs/Device.
+    ''' </summary>
+    Private Sub WithExtSweep(seedName As String, body As Action(Of PM_GUI.Form1, DeviceRunner))
+        WithSweepWindow(Sub(form, eps)
+                            Dim seed As New DeviceStandIn.Device(File.ReadAllLines("../../../../stubs/Device/" & seedName), TextWriter.Null)
+                            For Each sample In seed.Samples
+                                Pm.Dev.Device.Samples(sample.Key) = sample.Value
+                            Next
+                            Pm.Dev.Device.Status(588) = seed.Status(588)
+                            Sweep.RadioButtonExt.Checked = True
+                            Sweep.NumericExtChannels.Value = 3
+                            body(form, eps)
+                        End Sub)
     End Sub
 
     Private Sub ConnectLu()
@@ -66,15 +74,12 @@ Public Class SweepTests
 
     ''' <summary>Runs body with the sweep window open and the LU stand-in (lu.seed) connected.</summary>
     Private Sub WithLu(body As Action(Of PM_GUI.Form1, DeviceRunner))
-        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test"),
-              lu As New DeviceRunner("127.0.0.28", File.ReadAllLines("../../../../stubs/Device/lu.seed"))
-            Ui.Run(Sub()
-                       OpenSweepWindow(Pm.Form)
-                       ConnectLu()
-                       body(Pm.Form, lu)
-                       DisconnectLu()
-                       CloseSweepWindow(Pm.Form)
-                   End Sub)
+        Using lu As New DeviceRunner("127.0.0.28", File.ReadAllLines("../../../../stubs/Device/lu.seed"))
+            WithSweepWindow(Sub(form, eps)
+                                ConnectLu()
+                                body(form, lu)
+                                DisconnectLu()
+                            End Sub)
         End Using
     End Sub
 
@@ -111,14 +116,8 @@ Public Class SweepTests
 
     <Fact>
     Public Sub ExternalSweepWithBlankingFindsTheChannelsAndShowsTheDgd()
-        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
-            Ui.Run(Sub()
-                       Dim form = Pm.Form
-                       OpenSweepWindow(form)
-                       SeedRecording()
-                       Sweep.RadioButtonExt.Checked = True
+        WithExtSweep("sweep.seed", Sub(form, eps)
                        Sweep.RadioButtonLaserWithBlanking.Checked = True
-                       Sweep.NumericExtChannels.Value = 3
                        Dim before As Integer = eps.Log.ToString().Length
                        Ui.Click(Sweep.ButtonExtSweepREF)
                        Ui.WaitFor(Function() Sweep.ButtonExtSweepDUT.Enabled And Sweep.Enabled, "the reference sweep", 60)
@@ -130,21 +129,13 @@ Public Class SweepTests
                        Ui.WaitFor(Function() Result.Visible, "the result", 60)
                        Assert.Contains("DGD [s]:", Result.RichTextBox1.Text)
                        Assert.Equal(3, form.WP.DevTest.mMuellerList.Count)
-                       CloseSweepWindow(form)
                    End Sub)
-        End Using
     End Sub
 
     <Fact>
     Public Sub ExternalSweepWithStepTriggerTakesOneTableRunAChannel()
-        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
-            Ui.Run(Sub()
-                       Dim form = Pm.Form
-                       OpenSweepWindow(form)
-                       SeedRecording("steptrigger.seed")
-                       Sweep.RadioButtonExt.Checked = True
+        WithExtSweep("steptrigger.seed", Sub(form, eps)
                        Sweep.RadioButtonLaserWithStepTrigger.Checked = True
-                       Sweep.NumericExtChannels.Value = 3
                        Dim before As Integer = eps.Log.ToString().Length
                        Ui.Click(Sweep.ButtonExtSweepREF)
                        Ui.WaitFor(Function() Sweep.ButtonExtSweepDUT.Enabled And Sweep.Enabled, "the reference sweep", 60)
@@ -159,21 +150,13 @@ Public Class SweepTests
                        Ui.Click(Sweep.ButtonExtSweepDUT)
                        Ui.WaitFor(Function() Result.Visible, "the result", 60)
                        Assert.Equal(3, form.WP.DevTest.mMuellerList.Count)
-                       CloseSweepWindow(form)
                    End Sub)
-        End Using
     End Sub
 
     <Fact>
     Public Sub SweepCalibrationIsSavedAndLoadsBack()
         Dim file As String = Path.Combine(Path.GetTempPath(), "pmgui-sweepcal-" & Guid.NewGuid().ToString("N") & ".m")
-        Using eps As New DeviceRunner("127.0.0.26", "text 0x60 EPS test")
-            Ui.Run(Sub()
-                       Dim form = Pm.Form
-                       OpenSweepWindow(form)
-                       SeedRecording()
-                       Sweep.RadioButtonExt.Checked = True
-                       Sweep.NumericExtChannels.Value = 3
+        WithExtSweep("sweep.seed", Sub(form, eps)
                        Ui.FileDialogAnswers.Enqueue(file)
                        Ui.Click(Sweep.ButtonRunSweepCalibration)
                        Ui.WaitFor(Function() IO.File.Exists(file) And Sweep.Enabled, "the saved calibration", 60)
@@ -182,9 +165,7 @@ Public Class SweepTests
                        Ui.FileDialogAnswers.Enqueue(file)
                        Ui.Click(Sweep.ButtonLoadSweepCalibration)
                        Assert.Equal("Result of calibration file parsing: " & vbCr & "Number of Frequencies: 3" & vbCr & "Number of PDLDkorr Matrices: 3" & vbCr & "Number of DEPkorr Matrices: 3", Ui.MessageBoxes.Single())
-                       CloseSweepWindow(form)
                    End Sub)
-        End Using
         IO.File.Delete(file)
     End Sub
 
