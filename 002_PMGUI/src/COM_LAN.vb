@@ -36,6 +36,8 @@ Public Class COM_LAN
         If syncr.AsyncWaitHandle.WaitOne(2000, False) = False Then
             ResStr += "Handle not received."
             MsgBox("Timeout connecting to " + IP)
+        ElseIf Not EndConnectOk(LocalSocket, syncr, ResStr) Then
+            MsgBox("Cannot connect to " + IP)
         Else
             ReDim SendBuf(33)
             ReDim ReadBuf(31)
@@ -81,6 +83,16 @@ Public Class COM_LAN
             End If
         End If
         Return Success
+    End Function
+
+    Private Function EndConnectOk(ByVal LocalSocket As Socket, ByVal syncr As IAsyncResult, ByRef ResStr As String) As Boolean
+        Try
+            LocalSocket.EndConnect(syncr)
+            Return True
+        Catch ex As Exception
+            ResStr += ex.ToString
+            Return False
+        End Try
     End Function
 
     ''' <summary>
@@ -176,6 +188,7 @@ Public Class COM_LAN
                 ReadBufCountArr(i - 1) = CUShort(ReadBuf(2 * (i - 1)) * 256 + ReadBuf(2 * (i - 1) + 1))
             Next
             RegData = ReadBufCountArr
+            Success = 1
         End If
         Return Success
     End Function
@@ -223,7 +236,7 @@ Public Class COM_LAN
                     For i = 0 To size
                         ' Burst data is taken low byte first, unlike the high-byte-first single
                         ' register reads.
-                        BurstArr(i) = CUShort(ReadBuf(i) + ReadBuf(i + 1) * 256)
+                        BurstArr(i) = CUShort(ReadBuf(2 * i) + ReadBuf(2 * i + 1) * 256)
                     Next
                     Success = 1
                 End If
@@ -360,6 +373,7 @@ Public Class COM_LAN
                 Thread.Sleep(1)
                 startsend += 1
             End While
+            LANRes = 0
             If Dev.lanDev.Available > 0 Then
                 LANRes = Dev.lanDev.Receive(ResHSAddr)
                 Success = 1
@@ -368,6 +382,7 @@ Public Class COM_LAN
             datapos += LANRes
 
         End While
+        If datapos < PacketsinthisSequence * 8 Then Success = -1
         Dim stopsendzeit As DateTime = Now()
         Dim deltadatenzeit As TimeSpan = TimeSpan.FromTicks(stopsendzeit.Ticks - startsendzeit.Ticks)
 
