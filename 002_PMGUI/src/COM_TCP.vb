@@ -32,11 +32,19 @@ Public Class COM_TCP
 
         ' The connect wait is 2000 ms, separate from the 4000 ms send and receive timeouts set
         ' above.
-        If LocalSocket.BeginConnect(ClientIPEndPoint, Nothing, Nothing).AsyncWaitHandle.WaitOne(2000, False) = False Then
+        Dim Connecting As IAsyncResult = LocalSocket.BeginConnect(ClientIPEndPoint, Nothing, Nothing)
+        If Connecting.AsyncWaitHandle.WaitOne(2000, False) = False Then
             ResStr = ResStr + "Handle not received."
             MsgBox("Timeout connecting to " & IP)
             Return 0
         End If
+        Try
+            LocalSocket.EndConnect(Connecting)
+        Catch ex As SocketException
+            ResStr = ResStr + ex.ToString()
+            MsgBox("Cannot connect to " & IP)
+            Return 0
+        End Try
 
         Dim REQ(33) As Byte
         Dim ANS(31) As Byte
@@ -214,7 +222,7 @@ Public Class COM_TCP
                 If (Dev.TcpDev.Available >= nrBytesExpected) Then
                     numRx = Dev.TcpDev.Receive(BurstAns)
                     For i As Integer = 0 To RegStop - RegStart
-                        BurstArr(i) = BurstAns(i) + BurstAns(i + 1) * 256
+                        BurstArr(i) = BurstAns(2 * i) + BurstAns(2 * i + 1) * 256
                     Next
                     ret = 1
                 End If
@@ -312,8 +320,8 @@ Public Class COM_TCP
     ''' <summary>
     ''' Each address returns 8 bytes, unpacked into four big-endian words, so BurstArr needs 4 *
     ''' NumAddr elements. At most 2048 addresses are asked per sequence, which is 16384 bytes, the
-    ''' size of HSRegs. Example: NumAddr 5000 is read as 2048, 2048 and 904. Only the last
-    ''' sequence's result is returned.
+    ''' size of HSRegs. Example: NumAddr 5000 is read as 2048, 2048 and 904. A failed sequence
+    ''' stops the read and its result is returned; otherwise the last sequence's result is returned.
     ''' </summary>
     Function ReadRegisterHS(ByRef Dev As Form1.DeviceParams, ByVal StartAddr As UInt32, ByVal NumAddr As UInt16, ByRef BurstArr() As UInt16) As Integer
         Dim ret As Integer = -2
@@ -323,6 +331,7 @@ Public Class COM_TCP
             Dim PacketsinthisSequence As Integer = Math.Min(2048, NumAddr - curAddr)
             Dim startaddrseq As UInt32 = StartAddr + curAddr
             ret = ReadRegisterHSLAN_requestpackets(Dev, startaddrseq, PacketsinthisSequence, HSRegs)
+            If ret <> 1 Then Return ret
             For i = 0 To PacketsinthisSequence - 1
                 BurstArr(4 * curAddr + 4 * i) = HSRegs(8 * i) * 256 + HSRegs(8 * i + 1)
                 BurstArr(4 * curAddr + 4 * i + 1) = HSRegs(8 * i + 2) * 256 + HSRegs(8 * i + 3)
@@ -390,8 +399,7 @@ Public Class COM_TCP
 
         Dim numtimeouts As Integer = 0
         ' Bytes are gathered until PacketsinthisSequence * 8 arrive or 2000 empty polls pass. The
-        ' poll count is not reset between receives. ret is already 1 after the send, so the return
-        ' does not show whether every byte arrived.
+        ' poll count is not reset between receives. If fewer bytes arrive, -1 is returned.
         While (nrTotalRCVBytes < (PacketsinthisSequence * 8) And numtimeouts < 2000)
             While ((Dev.TcpDev.Available = 0) And numtimeouts < 2000)  'uscita quando buffer pieno ( o quando dati.available >0??)
                 numtimeouts = numtimeouts + 1
@@ -401,10 +409,11 @@ Public Class COM_TCP
             If Dev.TcpDev.Available > 0 Then
                 numRx = Dev.TcpDev.Receive(ans)
                 ret = 1
+                Array.Copy(ans, 0, Res, nrTotalRCVBytes, numRx)  'secondo num di rcv aggiunge a res
+                nrTotalRCVBytes += numRx
             End If
-            Array.Copy(ans, 0, Res, nrTotalRCVBytes, numRx)  'secondo num di rcv aggiunge a res
-            nrTotalRCVBytes += numRx
         End While
+        If nrTotalRCVBytes < (PacketsinthisSequence * 8) Then ret = -1
 
         Dim Laufzeit As TimeSpan = TimeSpan.FromTicks(Now.Ticks - str1.Ticks)
         Return ret
