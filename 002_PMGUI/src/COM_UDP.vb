@@ -48,6 +48,7 @@ Public Class COM_UDP
                 res = 1
                 ResStr = devName
             Else
+                res = 0
                 MsgBox("Device is not a " & Descr & ": " & devName)
             End If
         End If
@@ -289,12 +290,14 @@ Public Class COM_UDP
 
         While r < BurstLen
             Dim tmpres As Integer = ReadRegisterBurst_raw(EP, RegAddr, RegStart + r, RegData, BurstData)
+            res = tmpres
             Dim WriteLen As Integer = Math.Min(512, BurstLen - r)
             If tmpres > 0 Then
                 Buffer.BlockCopy(BurstData, 0, BurstArr, 2 * r, 2 * WriteLen)
-                ' r only advances on success, so a failed page is requested again at the same
-                ' offset.
+                ' r only advances on success. A failed page ends the read.
                 r = r + WriteLen
+            Else
+                Exit While
             End If
         End While
 
@@ -327,12 +330,12 @@ Public Class COM_UDP
         Dim udpClient As New UdpClient
         Dim i As Integer = 0
         Dim udpRespLen As Integer = 0
-        ' udpRespLen is not reset between sends, so pages arriving after a resend are appended to
-        ' those already collected.
+        ' udpRespLen is reset after each send, so pages from an earlier attempt are overwritten.
         Do While Not (udpRespLen = udpMaxRespLen) And i < 20
             i = i + 1 'avoid endless loop
             'Send command
             udpClient.Send(send_a, send_a.Length, EP)
+            udpRespLen = 0
             Dim t_start As DateTime = Now
             Dim t_end As DateTime = Now
             Dim time_delta As Double = 0
@@ -451,6 +454,8 @@ Public Class COM_UDP
             If res > 0 Then
                 Buffer.BlockCopy(BurstData, 0, BurstArr, r * 8, writeableAddr * 8)
                 r = r + writeableAddr
+            Else
+                Exit While
             End If
         End While
 
