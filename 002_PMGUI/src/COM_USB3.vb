@@ -33,7 +33,7 @@ Public Class COM_USB3
     Private Sub Pause_us(ByVal microseconds As Integer)
         Dim timer As New Diagnostics.Stopwatch
         timer.Start()
-        While timer.ElapsedTicks < microseconds * 10
+        While timer.Elapsed.Ticks < microseconds * 10
             ' do nothing
         End While
         timer.Stop()
@@ -496,7 +496,7 @@ Public Class COM_USB3
         End If
 
 
-        If (CRCCalc <> tmpCalcCRC) Then
+        If (CRCCalc <> tmpCalcCRC Or Result <> 0) Then
             ftStatus = FT_OTHER_ERROR ' confirmation
         End If
 
@@ -627,11 +627,11 @@ Public Class COM_USB3
 
         If (ftStatus = FT_OK) Then
             ftStatus = DeviceParams.ft3Dev.ReadPipeAsync(130, DataVec8, NumAddr * 8, NumBytesTransfered, Overlapped)
-        End If
 
-        ' Blocks (last argument True) until the overlapped read started above finishes. Both calls
-        ' must use the same Overlapped instance.
-        ftStatus = DeviceParams.ft3Dev.WaitAsync(Overlapped, NumBytesTransfered, True)
+            ' Blocks (last argument True) until the overlapped read started above finishes. Both calls
+            ' must use the same Overlapped instance.
+            ftStatus = DeviceParams.ft3Dev.WaitAsync(Overlapped, NumBytesTransfered, True)
+        End If
 
         If (ftStatus = FT_OK And NumBytesTransfered = NumAddr * 8) Then
 
@@ -753,9 +753,9 @@ Public Class COM_USB3
             BlockNrFPGA = 0
             ' 617 is &H269, the register the block number was written to above, so reading it back
             ' tells which block the FPGA actually delivered.
-            ftStatus = ReadRegister(DeviceParams, 617, BlockNrFPGA, tmpNumAddr, CRC_FPGA)
+            If (ftStatus = FT_OK) Then ftStatus = ReadRegister(DeviceParams, 617, BlockNrFPGA, tmpNumAddr, CRC_FPGA)
 
-            If (BlockNr <> BlockNrFPGA) Then
+            If (ftStatus = FT_OK And BlockNr <> BlockNrFPGA) Then
                 ' The message box halts this retry loop until it is dismissed.
                 MsgBox("BlockNr = " & BlockNr & ", BlockNr_FPGA = " & BlockNrFPGA)
                 ftStatus = FT_OTHER_ERROR ' data from wrong block! Frame readout not successfull, let's try it again
