@@ -17,7 +17,7 @@ Public Class DebugForm
             dacvalues(i) = i + 1
         Next
 
-        Form1.WP.EPS_TransferTest2 = False
+        Form1.WP.PM_TransferTest = False
     End Sub
 
     Private Sub DebugForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
