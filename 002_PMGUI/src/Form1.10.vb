@@ -15,10 +15,11 @@ Partial Public Class Form1
         Dim Punkt As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
         Dim ReadingStartIndex As Integer
 
+        Dim fs_UR As System.IO.FileStream = Nothing
         Try
             ' The header is read through its own stream, which is closed before the data stream is
             ' opened below.
-            Dim fs_UR As New System.IO.FileStream(System_Filename, FileMode.Open, FileAccess.Read)
+            fs_UR = New System.IO.FileStream(System_Filename, FileMode.Open, FileAccess.Read)
             Dim sr_UR As New System.IO.BinaryReader(fs_UR)
             WP.CurrentMemoryParameters = read_header(sr_UR)
             fs_UR.Close()
@@ -26,6 +27,7 @@ Partial Public Class Form1
         Catch ex As Exception
             ' Any failure while reading the header shows the exception and returns before the data
             ' arrays are touched.
+            If fs_UR IsNot Nothing Then fs_UR.Close()
             MsgBox(ex.ToString)
             Exit Sub
         End Try
@@ -47,6 +49,7 @@ Partial Public Class Form1
 
         Dim sr As New System.IO.BinaryReader(fs)
         Dim i As Integer = 0
+        Try
         If WP.CurrentMemoryParameters.IsBinary Then
             'Daten im binären Format aus .bin Dateien lesen
             sr.BaseStream.Position = WP.CurrentMemoryParameters.Headerlength
@@ -112,15 +115,15 @@ Partial Public Class Form1
                             Werte(2) = Werte(2).Replace(".", Punkt)
                             ' This is an offset around 32768. For example, 0 gives 32768, -1 gives
                             ' 0 and 0.5 gives 49152.
-                            WP.CurrentMemoryParameters.Data2(i) = CUShort(CDbl(Werte(2)) * 2 ^ 15 + 2 ^ 15)
+                            WP.CurrentMemoryParameters.Data2(i) = CUShort(Min(CDbl(Werte(2)) * 2 ^ 15 + 2 ^ 15, CDbl(UShort.MaxValue)))
                         End If
                         If IsNumeric(Werte(3)) Then
                             Werte(3) = Werte(3).Replace(".", Punkt)
-                            WP.CurrentMemoryParameters.Data3(i) = CUShort(CDbl(Werte(3)) * 2 ^ 15 + 2 ^ 15)
+                            WP.CurrentMemoryParameters.Data3(i) = CUShort(Min(CDbl(Werte(3)) * 2 ^ 15 + 2 ^ 15, CDbl(UShort.MaxValue)))
                         End If
                         If IsNumeric(Werte(4)) Then
                             Werte(4) = Werte(4).Replace(".", Punkt)
-                            WP.CurrentMemoryParameters.Data4(i) = CUShort(CDbl(Werte(4)) * 2 ^ 15 + 2 ^ 15)
+                            WP.CurrentMemoryParameters.Data4(i) = CUShort(Min(CDbl(Werte(4)) * 2 ^ 15 + 2 ^ 15, CDbl(UShort.MaxValue)))
                         End If
                         i += 1                                               'In Punktzähler hochzählen
                     Else
@@ -163,10 +166,12 @@ Partial Public Class Form1
 
         ' This is -1 when no record was read.
         WP.CurrentMemoryParameters.DataMaxIndex = i - 1         'Höchsten vorhandenen index des Speicherarrays festhalten
+        Finally
         fs.Close()
         sr.Close()
         Cursor = Cursors.Default
         RegTransferActive = False
+        End Try
     End Sub
 
 
