@@ -53,7 +53,7 @@ Partial Public Class Form1
 
         If My.Settings.LogFilePathIsApp Then 'we need absolute path/filename otherwise windows draws the log-file in c:\windows\system32.....
             ToolStripLogFileDirectory.SelectedIndex = 1
-            LOGFILE_FULLPATHNAME = LOGFILE_NAME
+            LOGFILE_FULLPATHNAME = Application.StartupPath & "\" & LOGFILE_NAME
         Else
             ToolStripLogFileDirectory.SelectedIndex = 0
             LOGFILE_FULLPATHNAME = Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & "\" & LOGFILE_NAME
@@ -98,7 +98,7 @@ Partial Public Class Form1
         If (WP.ModDemodOption = True) Then
             InfoString = InfoString & "Modulation/Demodulation option detected" & vbCr
         Else
-            TabControl.TabPages(5).Enabled = False
+            If TabControl.TabPages.Count > 5 Then TabControl.TabPages(5).Enabled = False
             ProgressBarModulationDepth.Maximum = 100
             ProgressBarModulationDepth.Value = 1
         End If

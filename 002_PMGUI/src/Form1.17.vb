@@ -445,9 +445,7 @@ Partial Public Class Form1
         Else
             My.Settings.LogFilePathIsApp = 1
             My.Settings.Save()
-            ' A bare file name is resolved against the process's current directory, not the
-            ' desktop.
-            LOGFILE_FULLPATHNAME = LOGFILE_NAME
+            LOGFILE_FULLPATHNAME = Application.StartupPath & "\" & LOGFILE_NAME
         End If
         ' Starts the newly selected log file with the current LogString.
         AddToLogFile(LOGFILE_FULLPATHNAME, vbCr & LogString & vbCr)
