@@ -395,7 +395,7 @@ Partial Public Class Form1
                 rising_edge.Add(i)
                 wrap_edge.Add(WP.CurrentMemoryParameters.Data1(i - 1))
                 wrap_edge.Add(WP.CurrentMemoryParameters.Data1(i))
-                wrap_edge.Add(WP.CurrentMemoryParameters.Data1(i + 1))
+                If i < WP.CurrentMemoryParameters.DataMaxIndex Then wrap_edge.Add(WP.CurrentMemoryParameters.Data1(i + 1))
             End If
             If WP.CurrentMemoryParameters.Data1(i - 1) < threshold And WP.CurrentMemoryParameters.Data1(i) >= threshold Then
                 falling_edge.Add(i)
