@@ -277,7 +277,7 @@ Partial Public Class Form1
                 ' This is the absolute address, including wraps. Example: LastMeas exponent 20, no
                 ' wraps, true block 2, flag 0 and PM_CurAddr mod 2^20 = 100 give 2·2^20 + 100.
                 ' While a transfer is pending during recording, one more block is counted.
-                PM_CurAddr_True = PM_CurBlock_Rounds * (2 ^ (WP.PM_Max_Memory_Exponent)) + (PM_CurBlock_True + SDRAM_ToggleTransferFlag_bool) * (2 ^ (WP.LastMeasMemoryExponent)) + WP.PM_CurAddr Mod (2 ^ (WP.LastMeasMemoryExponent))
+                PM_CurAddr_True = (PM_CurBlock_True + SDRAM_ToggleTransferFlag_bool) * (2 ^ (WP.LastMeasMemoryExponent)) + WP.PM_CurAddr Mod (2 ^ (WP.LastMeasMemoryExponent))
                 If PM_CurAddr_True <> Transfer_NextAddr Then
                     If ((WP.SDRAMActive Mod 2) = 0) And Not WP.GUI_AutoSave Then
                         WP.OscLoadStartAddr = Transfer_NextAddr Mod (2 ^ (WP.PM_Max_Memory_Exponent))
