@@ -120,7 +120,7 @@ Partial Public Class Form1
             ' Lock the whole bitmap
             Dim rect2 As New Rectangle(0, 0, bmp2.Width, bmp2.Height)
             ' Get the bitmap data:
-            Dim bmpData2 = bmp2.LockBits(rect2, Drawing.Imaging.ImageLockMode.WriteOnly, bmp2.PixelFormat)
+            Dim bmpData2 = bmp2.LockBits(rect2, Drawing.Imaging.ImageLockMode.ReadWrite, bmp2.PixelFormat)
             ' Get a pointer to the first scan line:
             Dim scan02 As IntPtr = bmpData2.Scan0
             Dim stride02 As Integer = bmpData2.Stride
@@ -586,6 +586,9 @@ Partial Public Class Form1
         End If
 
         g.DrawString(Text, drawFont, drawBrush, TempPointNew.X, TempPointNew.Y)
+        drawBrush.Dispose()
+        drawFont.Dispose()
+        g.Dispose()
     End Sub
 
     ''' <summary>
