@@ -189,7 +189,7 @@ foundpunt2:
 foundpunt3:
             'rechts nach links, oben nach unten
             'Diagonalen: Quadrant 1
-            For x As Integer = PoincObject_Right.X To PoincObject_Bottom.X Step -1
+            For x As Integer = PoincObject_Right.X To PoincObject_Top.X Step -1
                 For xn As Integer = 0 To PoincObject_Right.Y - PoincObject_Top.Y Step 1
                     pos = 4 * (xsize * (PoincObject_Top.Y + xn) + (x - xn))
                     If rgbValues(pos + 0) = r And rgbValues(pos + 1) = g And rgbValues(pos + 2) = b Then '204?
