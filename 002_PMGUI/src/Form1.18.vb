@@ -345,9 +345,10 @@ Partial Public Class Form1
                         Try
                             IO.Directory.CreateDirectory(System_Filename_Path & "\" & System_Filename_File & "000")
                         Catch ex As Exception
-                            ' A failed folder creation only shows the exception text. The base
-                            ' name below is still set to the subfolder path.
+                            ' A failed folder creation shows the exception text and saving is
+                            ' not started.
                             MsgBox(ex.ToString)
+                            Exit Sub
                         End Try
                     End If
                     ' The base name carries no extension. The extension is kept separately in
