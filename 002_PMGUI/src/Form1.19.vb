@@ -143,21 +143,24 @@ Partial Public Class Form1
                             Case "HiSens_Mode"
                                 If IsNumeric(lineSplit(1)) Then
                                     Dim targetValue As Integer = CInt(lineSplit(1))
-                                    ' Unlike BandSel, this index is not clamped. It must be -1 or
-                                    ' a valid item index, otherwise setting SelectedIndex throws
-                                    ' and the lines after it are not applied. The same holds for
-                                    ' S3_Orient, AutoAvg, LogFileDir, DataFileType,
-                                    ' DataFileTimestamp, AutoSaveFiles and AutoSaveSubDir.
+                                    ' Unlike BandSel, this index may stay at -1 to clear the
+                                    ' selection; other values are clamped to a valid item index.
+                                    ' The same holds for S3_Orient, AutoAvg, LogFileDir,
+                                    ' DataFileType, DataFileTimestamp, AutoSaveFiles and
+                                    ' AutoSaveSubDir.
+                                    targetValue = Max(-1, Min(ToolStripComboBoxHighSensitivityMode.Items.Count - 1, targetValue))
                                     ToolStripComboBoxHighSensitivityMode.SelectedIndex = targetValue
                                 End If
                             Case "S3_Orient"
                                 If IsNumeric(lineSplit(1)) Then
                                     Dim targetValue As Integer = CInt(lineSplit(1))
+                                    targetValue = Max(-1, Min(ToolStripComboBoxS3Orientation.Items.Count - 1, targetValue))
                                     ToolStripComboBoxS3Orientation.SelectedIndex = targetValue
                                 End If
                             Case "AutoAvg"
                                 If IsNumeric(lineSplit(1)) Then
                                     Dim targetValue As Integer = CInt(lineSplit(1))
+                                    targetValue = Max(-1, Min(ComboBoxAutoAveraging.Items.Count - 1, targetValue))
                                     ComboBoxAutoAveraging.SelectedIndex = targetValue
                                 End If
                             Case "NonNormPowRef"
@@ -168,26 +171,31 @@ Partial Public Class Form1
                             Case "LogFileDir"
                                 If IsNumeric(lineSplit(1)) Then
                                     Dim targetValue As Integer = CInt(lineSplit(1))
+                                    targetValue = Max(-1, Min(ToolStripLogFileDirectory.Items.Count - 1, targetValue))
                                     ToolStripLogFileDirectory.SelectedIndex = targetValue
                                 End If
                             Case "DataFileType"
                                 If IsNumeric(lineSplit(1)) Then
                                     Dim targetValue As Integer = CInt(lineSplit(1))
+                                    targetValue = Max(-1, Min(ComboBoxBinary.Items.Count - 1, targetValue))
                                     ComboBoxBinary.SelectedIndex = targetValue
                                 End If
                             Case "DataFileTimestamp"
                                 If IsNumeric(lineSplit(1)) Then
                                     Dim targetValue As Integer = CInt(lineSplit(1))
+                                    targetValue = Max(-1, Min(ToolStripTimestamp.Items.Count - 1, targetValue))
                                     ToolStripTimestamp.SelectedIndex = targetValue
                                 End If
                             Case "AutoSaveFiles"
                                 If IsNumeric(lineSplit(1)) Then
                                     Dim targetValue As Integer = CInt(lineSplit(1))
+                                    targetValue = Max(-1, Min(ComboBoxSaveIndexFile.Items.Count - 1, targetValue))
                                     ComboBoxSaveIndexFile.SelectedIndex = targetValue
                                 End If
                             Case "AutoSaveSubDir"
                                 If IsNumeric(lineSplit(1)) Then
                                     Dim targetValue As Integer = CInt(lineSplit(1))
+                                    targetValue = Max(-1, Min(ToolStripComboBoxSubDirs.Items.Count - 1, targetValue))
                                     ToolStripComboBoxSubDirs.SelectedIndex = targetValue
                                 End If
                             Case "PreTriggerSamples"
