@@ -216,7 +216,7 @@ Partial Public Class Form1
                 ConfigStreamWriter.Close()
 
             Catch ex As Exception
-
+                MsgBox("Error while saving configuration to file:" & Chr(13) & ex.Message)
             End Try
         End If
 
@@ -416,7 +416,7 @@ Partial Public Class Form1
             Dim MMrrEnd As Integer
             Dim ExtraResult As Double
             MMrrEnd = i + Datapoints - 1 '= end index of first set
-            If MMrrEnd < WP.DevTest.mMuellerList.Count Then
+            If MMrrEnd < WP.DevTest.mMuellerList.Count AndAlso MMrrEnd >= i Then
                 For j = i To MMrrEnd
                     MuellerSubMatrx.Add(WP.DevTest.mMuellerList(j))
                 Next
@@ -512,7 +512,7 @@ Partial Public Class Form1
             Dim MMrrEnd As Integer
             Dim ExtraResult As Double
             MMrrEnd = i + Datapoints - 1 '= end index of first set
-            If MMrrEnd < WP.DevTest.mMuellerList.Count Then
+            If MMrrEnd < WP.DevTest.mMuellerList.Count AndAlso MMrrEnd >= i Then
                 For j = i To MMrrEnd
                     MuellerSubMatrx.Add(WP.DevTest.mMuellerList(j))
                 Next
