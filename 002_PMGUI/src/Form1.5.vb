@@ -92,7 +92,7 @@ Partial Public Class Form1
                 End If
             End If
 
-            If (BGW.CancellationPending = False And OptimizeTable = False) Then
+            If (BGW.CancellationPending = False And OptimizeTable = False And err >= 0) Then
                 ' Both paths apply the same PDL and depolarization correction matrices before
                 ' storing.
                 If MeasDUT = False Then
@@ -502,6 +502,8 @@ Partial Public Class Form1
                 ' The DUT path reuses the reference normalization.
                 param.PowerReference_DUT = param.PowerReference
                 param.RecPar.MemoryPowerLeftShift_DUT = param.RecPar.MemoryPowerLeftShift
+            Else
+                Comm.SetMemoryPowerLeftShift(param.DevPM, param.RecPar.MemoryPowerLeftShift)
             End If
         Else
             Comm.SetMemoryPowerLeftShift(param.DevPM, param.RecPar.MemoryPowerLeftShift)
