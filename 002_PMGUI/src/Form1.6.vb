@@ -212,7 +212,7 @@ Partial Public Class Form1
         ' 65535 is ignored as a reading. Otherwise the low two bits flag a change, and only those
         ' bits are cleared in the write-back, so the other bits of register 697 keep their value.
         If value(9) < 65535 AndAlso (value(9) And &H3US) > 0 Then
-            Comm.WriteRegister(param.DevPM, 697, CUShort(value(9) And &HFFCUS))         'lösche ChangeBit
+            Comm.WriteRegister(param.DevPM, 697, CUShort(value(9) And &HFFFCUS))         'lösche ChangeBit
             GetNewG(param)                          'neue normierungskonstante bestimmen
         End If
 
@@ -342,10 +342,10 @@ Partial Public Class Form1
             ' box.
             EPS_MeasTable = -1
         Else
-            Array.Clear(param.CurrentMemoryParameters.Data1, 0, npos - 1)       'Neues Array erzeugen für das Holen der Messwerte
-            Array.Clear(param.CurrentMemoryParameters.Data2, 0, npos - 1)       'Neues Array erzeugen für das Holen der Messwerte
-            Array.Clear(param.CurrentMemoryParameters.Data3, 0, npos - 1)       'Neues Array erzeugen für das Holen der Messwerte
-            Array.Clear(param.CurrentMemoryParameters.Data4, 0, npos - 1)       'Neues Array erzeugen für das Holen der Messwerte
+            Array.Clear(param.CurrentMemoryParameters.Data1, 0, npos)       'Neues Array erzeugen für das Holen der Messwerte
+            Array.Clear(param.CurrentMemoryParameters.Data2, 0, npos)       'Neues Array erzeugen für das Holen der Messwerte
+            Array.Clear(param.CurrentMemoryParameters.Data3, 0, npos)       'Neues Array erzeugen für das Holen der Messwerte
+            Array.Clear(param.CurrentMemoryParameters.Data4, 0, npos)       'Neues Array erzeugen für das Holen der Messwerte
             Dim varay As UShort() = New UShort(4 * AVG * npos - 1) {}
             Comm.ReadRegisterHS(param.DevPM, 0, AVG * npos, varay)          'Get works The readout length is always in 32 bit words
 
@@ -503,7 +503,7 @@ Partial Public Class Form1
             End If
 
             SweepChParStr = "Measuring at channel " & iChannel & "..."
-            BGW.ReportProgress(CInt((iChannel - tStart) / (tStop - tStart) * 100), SweepChParStr)
+            BGW.ReportProgress(If(tStop = tStart, 0, CInt((iChannel - tStart) / (tStop - tStart) * 100)), SweepChParStr)
 
             ' Frequency is built in steps of 1/10000. Start 191.3, spacing 500 and channel 3 give
             ' (1913000 + 2·500)/10000 = 191.4, and register 581 then gets 19140.
