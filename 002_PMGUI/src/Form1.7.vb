@@ -255,8 +255,8 @@ Partial Public Class Form1
         Dim ErrCode As Integer = -3
         ErrCode = 1
         Try
-            Dim Stream = New FileStream(param.Cal.CalFileName, FileMode.Create)
-            Dim BinByt As New BinaryWriter(Stream)
+            Using Stream = New FileStream(param.Cal.CalFileName, FileMode.Create)
+            Using BinByt As New BinaryWriter(Stream)
 
             'Actual values
             Dim MMinvCur As New DenseMatrix(4, 4)
@@ -295,6 +295,8 @@ Partial Public Class Form1
 
             Stream.Close()
             BinByt.Close()
+            End Using
+            End Using
 
         Catch ex As Exception
             ErrCode = -3
@@ -350,7 +352,7 @@ Partial Public Class Form1
             End If
 
             'MMinv_shift
-            If readLines(Counter).StartsWith("MMinv_shift =") Then
+            If Counter < readLines.Length AndAlso readLines(Counter).StartsWith("MMinv_shift =") Then
                 MatrixArr = System.Text.RegularExpressions.Regex.Split(readLines(Counter).Trim.Replace("]", "").Replace(";", ""), "=")
                 Dim dob As Double
                 If Double.TryParse(MatrixArr(1), dob) Then
