@@ -65,7 +65,7 @@ Partial Public Class Form1
         End If
         For i = fp.LastSavedIndex + 1 To fp.DataMaxIndex
             If (i Mod (16 * 1024)) = 0 Then
-                BGW.ReportProgress((i / (fp.DataMaxIndex - fp.LastSavedIndex + 1)) * 100, text2add)
+                BGW.ReportProgress(((i - fp.LastSavedIndex) / (fp.DataMaxIndex - fp.LastSavedIndex + 1)) * 100, text2add)
                 Application.DoEvents()
             End If
 
