@@ -564,7 +564,7 @@ Partial Class Form1
         '
         'CLoseButton
         '
-        Me.CLoseButton.Location = New System.Drawing.Point(RegSDRAMCurrAddr, 402)
+        Me.CLoseButton.Location = New System.Drawing.Point(588, 402)
         Me.CLoseButton.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.CLoseButton.Name = "CLoseButton"
         Me.CLoseButton.Size = New System.Drawing.Size(79, 22)
