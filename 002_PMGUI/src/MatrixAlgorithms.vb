@@ -911,11 +911,11 @@ Public Class MatrixAlgorithms
         Dim Fouttemp_1 As MathNet.Numerics.LinearAlgebra.Double.DenseVector = Fout.Column(0)
         Dim Fouttemp_2 As MathNet.Numerics.LinearAlgebra.Double.DenseVector = Fout.Row(0)
         Dim compare As MathNet.Numerics.LinearAlgebra.Double.DenseVector = MathNet.Numerics.LinearAlgebra.Double.DenseVector.OfArray(New Double() {1.0, 0, 0, 0})
-        Dim eigenvaluediff As Double = Math.Abs(vS.Subtract(vS.Sum() / 4.0).Sum())
+        Dim eigenvaluediff As Double = vS.Subtract(vS.Sum() / 4.0).Norm(1.0)
         ' When the first row and column of Fin and Fout already match (1,0,0,0) within 1e-10, Fin
         ' is set to the identity and Fout is recomputed so that Fout·PP·Fin still equals
         ' Kronecker. PP must be invertible for this.
-        If ((Math.Abs(Fintemp_1.Subtract(compare).Sum()) + Math.Abs(Fintemp_2.Subtract(compare).Sum()) + Math.Abs(Fouttemp_1.Subtract(compare).Sum()) + Math.Abs(Fouttemp_2.Subtract(compare).Sum())) < (10 ^ -10) And eigenvaluediff < (10 ^ -10)) Then
+        If ((Fintemp_1.Subtract(compare).Norm(1.0) + Fintemp_2.Subtract(compare).Norm(1.0) + Fouttemp_1.Subtract(compare).Norm(1.0) + Fouttemp_2.Subtract(compare).Norm(1.0)) < (10 ^ -10) And eigenvaluediff < (10 ^ -10)) Then
 
             Fin = MathNet.Numerics.LinearAlgebra.Double.DenseMatrix.CreateDiagonal(4, 4, 1.0)
             Fout = Kronecker.Multiply(Fin.Inverse()).Multiply(PP.Inverse())
@@ -1211,7 +1211,7 @@ Public Class MatrixAlgorithms
 
 #Region "GUI Sub"
     ''' <summary>
-    ''' Normalizes entries FirstIndex..Lastindex−1 in place, so the caller's arrays change. Returns
+    ''' Normalizes entries FirstIndex..Lastindex in place, so the caller's arrays change. Returns
     ''' the largest angular rate, never below 0.
     ''' </summary>
     Public Shared Function GetVelocity(ByRef Velocity As Single(), _
@@ -1225,7 +1225,7 @@ Public Class MatrixAlgorithms
 
         Dim retVel As Single = 0.0
         Dim L As Double = 0.0
-        For i As Integer = FirstIndex To Lastindex - 1
+        For i As Integer = FirstIndex To Lastindex
             L = Math.Sqrt(Math.Pow(CType(Data2(i), Double), 2.0) + Math.Pow(CType(Data3(i), Double), 2.0) + Math.Pow(CType(Data4(i), Double), 2.0))
             Data2(i) = CType(Data2(i) / L, Single)
             Data3(i) = CType(Data3(i) / L, Single)
