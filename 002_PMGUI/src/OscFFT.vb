@@ -247,7 +247,7 @@ Public Class OscFFT
             ' and a max point so narrow peaks stay visible. For example, 10000 bins give count=3
             ' and about 6668 points.
             Dim count As Integer = Math.Ceiling(NPtsLim / 4096)
-            ' Seeded with bin 0, so the first emission at n=0 plots bin 0 itself.
+            ' Seeded with bin 0, the first bin of the first group.
             Dim S0min As Single = Complex.Abs(S0(0))
             Dim S0max As Single = Complex.Abs(S0(0))
             Dim S1min As Single = Complex.Abs(S1(0))
@@ -259,24 +259,7 @@ Public Class OscFFT
 
             For n = 0 To NPtsLim
                 If n Mod count = 0 Then
-                    freq = n / (Pts * 10 * (10 ^ -9) * (2 ^ Form1.WP.CurrentMemoryParameters.ATE)) / unit
-                    If plot_pwr_FFT Then
-                        Chart1.Series("Stokes0").Points.AddXY(freq, S0min)
-                        Chart1.Series("Stokes0").Points.AddXY(freq, S0max)
-                    End If
-                    If plot_S1_FFT Then
-                        Chart1.Series("Stokes1").Points.AddXY(freq, S1min)
-                        Chart1.Series("Stokes1").Points.AddXY(freq, S1max)
-                    End If
-                    If plot_S2_FFT Then
-                        Chart1.Series("Stokes2").Points.AddXY(freq, S2min)
-                        Chart1.Series("Stokes2").Points.AddXY(freq, S2max)
-                    End If
-                    If plot_S3_FFT Then
-                        Chart1.Series("Stokes3").Points.AddXY(freq, S3min)
-                        Chart1.Series("Stokes3").Points.AddXY(freq, S3max)
-                    End If
-                    ' Starts the next group's min/max from bin n.
+                    ' Starts the group's min/max from bin n.
                     S0min = Complex.Abs(S0(n))
                     S0max = Complex.Abs(S0(n))
                     S1min = Complex.Abs(S1(n))
@@ -294,6 +277,26 @@ Public Class OscFFT
                     If Complex.Abs(S2(n)) > S2max Then S2max = Complex.Abs(S2(n))
                     If Complex.Abs(S3(n)) < S3min Then S3min = Complex.Abs(S3(n))
                     If Complex.Abs(S3(n)) > S3max Then S3max = Complex.Abs(S3(n))
+                End If
+                ' Emits the group at its start frequency once its last bin is taken in.
+                If n Mod count = count - 1 OrElse n = NPtsLim Then
+                    freq = (n - n Mod count) / (Pts * 10 * (10 ^ -9) * (2 ^ Form1.WP.CurrentMemoryParameters.ATE)) / unit
+                    If plot_pwr_FFT Then
+                        Chart1.Series("Stokes0").Points.AddXY(freq, S0min)
+                        Chart1.Series("Stokes0").Points.AddXY(freq, S0max)
+                    End If
+                    If plot_S1_FFT Then
+                        Chart1.Series("Stokes1").Points.AddXY(freq, S1min)
+                        Chart1.Series("Stokes1").Points.AddXY(freq, S1max)
+                    End If
+                    If plot_S2_FFT Then
+                        Chart1.Series("Stokes2").Points.AddXY(freq, S2min)
+                        Chart1.Series("Stokes2").Points.AddXY(freq, S2max)
+                    End If
+                    If plot_S3_FFT Then
+                        Chart1.Series("Stokes3").Points.AddXY(freq, S3min)
+                        Chart1.Series("Stokes3").Points.AddXY(freq, S3max)
+                    End If
                 End If
             Next
 
