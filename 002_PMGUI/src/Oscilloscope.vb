@@ -427,6 +427,16 @@ Public Class Oscilloscope
 
                 Next
 
+                ShiftedXPoint = Form1.WP.CurrentMemoryParameters.TimeStamps_ns(LastIndex) / Scaling
+                Chart1.Series(0).Points.AddXY(ShiftedXPoint, yPower0)
+                Chart1.Series(0).Points.AddXY(ShiftedXPoint, yPower1)
+                Chart1.Series(1).Points.AddXY(ShiftedXPoint, yStokes11)
+                Chart1.Series(1).Points.AddXY(ShiftedXPoint, yStokes12)
+                Chart1.Series(2).Points.AddXY(ShiftedXPoint, yStokes21)
+                Chart1.Series(2).Points.AddXY(ShiftedXPoint, yStokes22)
+                Chart1.Series(3).Points.AddXY(ShiftedXPoint, yStokes31)
+                Chart1.Series(3).Points.AddXY(ShiftedXPoint, yStokes32)
+
             End If
 
             Application.DoEvents()
@@ -548,9 +558,9 @@ Public Class Oscilloscope
     Private Sub ButtonZoomOut_Click(sender As Object, e As EventArgs) Handles ButtonZoomOut.Click
         Dim tmin As ULong = Form1.WP.CurrentMemoryParameters.TimeStamps_ns(0)
         Dim tmax As ULong = Form1.WP.CurrentMemoryParameters.TimeStamps_ns(Form1.WP.CurrentMemoryParameters.DataMaxIndex)
-        ' Doubles the span, but never past the whole record. The center stays, and
-        ' Data_Replot_zoom moves the window back inside the record.
-        FigParam.TimeSpan_ns = min(tmax - tmin, CULng(FigParam.TimeSpan_ns * 2))
+        ' Doubles the span, but never past the whole record; a zero span opens to the whole
+        ' record. The center stays, and Data_Replot_zoom moves the window back inside the record.
+        FigParam.TimeSpan_ns = If(FigParam.TimeSpan_ns = 0UL, tmax - tmin, min(tmax - tmin, CULng(FigParam.TimeSpan_ns * 2)))
         Data_Replot_zoom()
     End Sub
 
