@@ -234,7 +234,7 @@ Partial Public Class Form1
         End If
         If param.Cal.CopyCalFromFactory Then
             param.Cal.CopyCalFromFactory = False
-            ' The factory matrix of the selected frequency, scaled by 2^16 as PM_COM.GetMMinv reads it.
+            ' The factory matrix of the selected frequency as its registers hold it, scaled by 2^16.
             Dim Factory As New DenseMatrix(4, 4)
             Comm.ReadMatrix(param.DevPM, Factory, &H6E)
             SetUserCalMatrix(param, Factory, 16)

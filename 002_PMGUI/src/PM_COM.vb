@@ -443,7 +443,7 @@ Public Class PM_COM
 		Dim LocalMatrix As MathNet.Numerics.LinearAlgebra.Double.DenseMatrix = New MathNet.Numerics.LinearAlgebra.Double.DenseMatrix(4, 4)
 		' With offset &H6E the matrix spans registers 622 to 637.
 		ReadMatrix(LocalDev, LocalMatrix, &H6E)
-		LocalMatrix.Divide(65536)
+		LocalMatrix.Divide(65536, LocalMatrix)
 		Return LocalMatrix
 	End Function
 
