@@ -16,9 +16,8 @@ Public Class SweepLU1000
     End Sub
 
     Private Sub SweepLU1000_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Only USB links are dropped here; ButtonClose also drops TCP and UDP links before
-        ' closing.
-        If (Form1.WP.DevLU.IsConnectedByUSB2 = True) Or (Form1.WP.DevLU.IsConnectedByUSB3 = True) Then
+        ' USB, TCP and UDP links are dropped here, as ButtonClose does before closing.
+        If (Form1.WP.DevLU.IsConnectedByTCP = True) Or (Form1.WP.DevLU.IsConnectedByUDP = True) Or (Form1.WP.DevLU.IsConnectedByUSB2 = True) Or (Form1.WP.DevLU.IsConnectedByUSB3 = True) Then
             Form1.WP.DevLU.Disconnect = True
         End If
     End Sub
@@ -478,9 +477,9 @@ Public Class SweepLU1000
         End If
         If Form1.CheckBoxSwitch1.Checked Then
             If CheckBoxHighSensMode.Checked Then
-                Form1.WP.SensitiveModeEn = SensModeEN.OFF
-            Else
                 Form1.WP.SensitiveModeEn = SensModeEN.ON_mode1
+            Else
+                Form1.WP.SensitiveModeEn = SensModeEN.OFF
             End If
             ' The mode is pushed only when CheckBoxSwitch1 is checked; otherwise only the RecPar
             ' flag changes.
