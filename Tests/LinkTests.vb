@@ -69,4 +69,22 @@ Public Class LinkTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub LanMemoryReadThatStopsShortFails()
+        Dim device As New Net.Sockets.TcpListener(Net.IPAddress.Parse("127.0.0.23"), 5025)
+        device.Start()
+        Ui.Run(Sub()
+                   Dim dev As New PM_GUI.Form1.DeviceParams With {.IsConnectedByTCP = True, .TcpDev = New Net.Sockets.Socket(Net.Sockets.AddressFamily.InterNetwork, Net.Sockets.SocketType.Stream, Net.Sockets.ProtocolType.Tcp)}
+                   dev.TcpDev.Connect("127.0.0.23", 5025)
+                   Using peer As Net.Sockets.Socket = device.AcceptSocket()
+                       ' Of the two samples asked for, one arrives.
+                       peer.Send(New Byte() {0, 1, 0, 2, 0, 3, 0, 4})
+                       Dim samples(7) As UShort
+                       Assert.NotEqual(1, New PM_GUI.PM_COM().ReadRegisterHS(dev, 0, 2, samples))
+                   End Using
+                   dev.TcpDev.Close()
+               End Sub)
+        device.Stop()
+    End Sub
+
 End Class

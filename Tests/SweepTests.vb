@@ -93,6 +93,15 @@ Public Class SweepTests
                        Assert.Contains("Grid Spacing: 050.00 GHz", text)
                        Assert.Contains("Max. Channel Nr.: 96", text)
                        Assert.Equal(96D, Sweep.NumericUpDownLastChannel.Value)
+                       ' With switch 1 on the DUT path, the high-sensitivity box turns the polarimeter's mode on (708 = 0) and off (708 = 1).
+                       Dim switch1 As Boolean = form.CheckBoxSwitch1.Checked
+                       form.CheckBoxSwitch1.Checked = True
+                       Pm.Dev.Device.Registers(708) = 5
+                       Sweep.CheckBoxHighSensMode.Checked = True
+                       Pm.WaitForWrite(708, 0)
+                       Sweep.CheckBoxHighSensMode.Checked = False
+                       Pm.WaitForWrite(708, 1)
+                       form.CheckBoxSwitch1.Checked = switch1
                    End Sub)
     End Sub
 

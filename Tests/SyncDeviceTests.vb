@@ -130,6 +130,14 @@ Public Class SyncDeviceTests
                    Assert.Equal(32868, Pm.Dev.Device.Registers(560))
                    Assert.Equal(33168, Pm.Dev.Device.Registers(575))
                    Assert.Equal(14, Pm.Dev.Device.Registers(576))
+                   ' The shift line may be left out: the matrix is loaded and the shift is 0.
+                   IO.File.WriteAllText(file, text.Substring(0, text.IndexOf("MMinv_shift")))
+                   Pm.Dev.Device.Registers(560) = 0
+                   Pm.Dev.Device.Registers(577) = 0
+                   form.WP.Cal.LoadCalFromFile = True
+                   Pm.WaitForWrite(577, 1)
+                   Assert.Equal(32868, Pm.Dev.Device.Registers(560))
+                   Assert.Equal(0, Pm.Dev.Device.Registers(576))
                    ' A file that holds no matrix is refused and writes nothing.
                    IO.File.WriteAllText(file, "no calibration here")
                    Pm.Dev.Device.Registers(560) = 0
