@@ -147,7 +147,7 @@ Partial Public Class Form1
         Comm.WriteRegister(param.DevPM, CUShort(BaseAddr + 16), MMinv_shift)
         ' Written last, after all matrix words and the shift. Register 577 is the one read back as
         ' PM_ExtCalibration.
-        Comm.WriteRegister(param.DevPM, 577, 1)
+        Comm.WriteRegister(param.DevPM, RegUseExtCal, 1)
     End Sub
 
     Private Sub PM_INIT(ByRef param As WorkParameters)
@@ -168,10 +168,10 @@ Partial Public Class Form1
         Next
         ModuleName = ModuleName.TrimEnd(CType(" ", Char()))
         param.ModuleType = ModuleName
-        Comm.ReadRegister(param.DevPM, 645, param.SerialNumber)
+        Comm.ReadRegister(param.DevPM, RegModuleSerial, param.SerialNumber)
         Comm.ReadRegister(param.DevPM, 557, DummyUShort)
         param.S3Inv = CUShort(DummyUShort Mod 2)
-        Comm.ReadRegister(param.DevPM, 640, param.FirmwareVersion)
+        Comm.ReadRegister(param.DevPM, RegFirmWare, param.FirmwareVersion)
         Comm.ReadRegister(param.DevPM, 614, Value)
         ' Only the low nibble is checked, and only the value 1 enables the option.
         If (Value And 15) = 1 Then
@@ -241,7 +241,7 @@ Partial Public Class Form1
             ' Read-modify-write sets bit 0 and keeps the other bits of 725.
             Comm.WriteRegister(param.DevPM, 725, CUShort(Value Or 1))
         End If
-        Comm.ReadRegister(param.DevPM, 646, param.DevMaxPower)
+        Comm.ReadRegister(param.DevPM, RegMaxPower, param.DevMaxPower)
         Comm.ReadRegister(param.DevPM, 709, Value)
         ' If all nine low bits of 709 are set, sensitive mode is off. Otherwise 712 decides: 2
         ' gives mode 2, 201..299 gives mode 1, and any other value leaves SensitiveModeNum
@@ -257,7 +257,7 @@ Partial Public Class Form1
             End If
         End If
         param.SensitiveModeEn = Comm.getsensmode(param.DevPM)
-        Comm.ReadRegister(param.DevPM, 585, Value)
+        Comm.ReadRegister(param.DevPM, RegMemoryExponent, Value)
         ' Low byte is clamped to 10..27 and high byte to 26..27, so out-of-range device values
         ' never reach the memory settings.
         param.GUI_Memory_Exponent = CUShort(Math.Max(10, Math.Min(27, Value And 255)))
@@ -268,11 +268,11 @@ Partial Public Class Form1
         Value = CUShort(Value Mod 4)
         param.PM_Normierung = CUShort(Math.Min(2, CInt(Value)))
         param.GUI_Normierung = param.PM_Normierung
-        Comm.ReadRegister(param.DevPM, 587, Value)
+        Comm.ReadRegister(param.DevPM, RegSdramPowerDop, Value)
         ' Bit 1 of 587 selects Stokes DOP.
         param.LastMeasStokesDOP = CUShort(Math.Floor(Value / 2.0) Mod 2.0)
         param.MeasStokesDOP = param.LastMeasStokesDOP
-        Comm.ReadRegister(param.DevPM, 604, param.TrigStatus)
+        Comm.ReadRegister(param.DevPM, RegGateTrigIntExt, param.TrigStatus)
         Comm.ReadRegister(param.DevPM, 739, Value)
         ' 65535 skips the update and keeps the previous BNC delay. Otherwise bits 0..8 give tau
         ' and bits 9..12 the clock exponent.
@@ -280,14 +280,14 @@ Partial Public Class Form1
             param.RecPar.BNCDelayTau = CUShort(Value Mod 512.0)
             param.RecPar.BNCDelayClkExp = CUShort(CInt(Value Mod 8192.0) >> 9)
         End If
-        Comm.ReadRegister(param.DevPM, 603, param.PM_SOPTrigger_Threshold)
-        Comm.ReadRegister(param.DevPM, 598, Value)
+        Comm.ReadRegister(param.DevPM, RegTriggerThreshold, param.PM_SOPTrigger_Threshold)
+        Comm.ReadRegister(param.DevPM, RegTriggerRefSopDelayed, Value)
         param.GUI_Reference_Use_Intern = CUShort(Value Mod 2)
         ' Bit 0 selects the internal reference. Bits 1..6 plus one give tau in 1..64, and bits
         ' 7..10 give the clock exponent.
         param.GUI_Reference_Intern_Tau = CUShort((Value >> 1) Mod 64.0 + 1.0)
         param.GUI_Reference_Intern_ClkExp = CUShort((Value >> 7) Mod 16.0)
-        Comm.ReadRegister(param.DevPM, 599, param.GUI_ReferenceSOP(0))
+        Comm.ReadRegister(param.DevPM, RegTriggerRefSOP_S1, param.GUI_ReferenceSOP(0))
         Comm.ReadRegister(param.DevPM, 600, param.GUI_ReferenceSOP(1))
         Comm.ReadRegister(param.DevPM, 601, param.GUI_ReferenceSOP(2))
         Comm.ReadRegister(param.DevPM, RegPowTriggerRef, param.PowerRef)
@@ -305,17 +305,17 @@ Partial Public Class Form1
         Comm.GetFrequency(param.DevPM, DummyUShort)
         param.GUI_FreqSel = DummyUShort
         param.PM_FreqSel = DummyUShort
-        Comm.ReadRegister(param.DevPM, 945, param.PM_FanSetpoint)
+        Comm.ReadRegister(param.DevPM, RegFanSetpoint, param.PM_FanSetpoint)
         param.GUI_FanSetpoint = param.PM_FanSetpoint
-        Comm.ReadRegister(param.DevPM, 943, param.PM_HeatSetpoint)
+        Comm.ReadRegister(param.DevPM, RegHeatSetpoint, param.PM_HeatSetpoint)
         param.GUI_HeatSetpoint = param.PM_HeatSetpoint
-        Comm.ReadRegister(param.DevPM, 944, param.PM_HeatEnable)
+        Comm.ReadRegister(param.DevPM, RegHeatEnable, param.PM_HeatEnable)
         param.GUI_HeatEnable = param.PM_HeatEnable
-        Comm.ReadRegister(param.DevPM, 513, param.GUI_ATE)
+        Comm.ReadRegister(param.DevPM, RegATE, param.GUI_ATE)
         param.PM_ATE = param.GUI_ATE
-        Comm.ReadRegister(param.DevPM, 577, param.PM_ExtCalibration)
+        Comm.ReadRegister(param.DevPM, RegUseExtCal, param.PM_ExtCalibration)
         param.GUI_ExtCalibration = param.PM_ExtCalibration
-        Comm.ReadRegister(param.DevPM, 590, param.PM_CurBlock)
+        Comm.ReadRegister(param.DevPM, RegCurBlock, param.PM_CurBlock)
         Comm.ReadRegister(param.DevPM, RegSDRAMCurrAddr, DummyUShort)
         param.PM_CurAddr = DummyUShort
         Comm.ReadRegister(param.DevPM, 589, DummyUShort)
@@ -366,7 +366,7 @@ Partial Public Class Form1
         Comm.WriteRegister(param.DevPM, 695, CUShort(GmatInt(7)))
         Comm.WriteRegister(param.DevPM, 696, CUShort(GmatInt(8)))
         Comm.WriteRegister(param.DevPM, 697, 768)
-        Comm.ReadRegister(param.DevPM, 584, param.SDRAMActive)
+        Comm.ReadRegister(param.DevPM, RegSDRAMTrigger, param.SDRAMActive)
         ' Bit 2 marks cyclic memory and bit 8 marks DUS mode.
         If (param.SDRAMActive And 4) > 0 Then
             param.SDRAM_IsCyclic = True
@@ -380,7 +380,7 @@ Partial Public Class Form1
         End If
         Comm.ReadRegister(param.DevPM, 714, param.RecPar.DUS_threshold)
         Comm.ReadRegister(param.DevPM, 716, param.RecPar.DUS_MinATE)
-        Comm.ReadRegister(param.DevPM, 599, Value)
+        Comm.ReadRegister(param.DevPM, RegTriggerRefSOP_S1, Value)
         ' Offset binary scaled to [-1, 1): 49152 gives 0.5 and 32768 gives 0.
         param.PM_SOPTrigger_SOPReference(0) = CSng((Value - 32768.0) / 32768.0)
         Comm.ReadRegister(param.DevPM, 600, Value)

@@ -102,7 +102,7 @@ Partial Public Class Form1
         Dim data3 As UShort
 
         If param.Recal_Rotation = 1 Then
-            Comm.ReadRegister(param.DevPM, 577, data1)
+            Comm.ReadRegister(param.DevPM, RegUseExtCal, data1)
             ' Bit 0 of 577 chooses the target. With 0, the rotation registers at 790 are written.
             ' With 1, the matrix read at 48 is premultiplied and passed to SetUserCalMatrix.
             ROT_SEL = data1 And 1
@@ -185,7 +185,7 @@ Partial Public Class Form1
             Else
                 Dim matcal As New DenseMatrix(4)
                 Comm.ReadMatrix(param.DevPM, matcal, 48)
-                Comm.ReadRegister(param.DevPM, 576, data2)
+                Comm.ReadRegister(param.DevPM, RegUserCalFP, data2)
                 matcal = matrot * matcal
                 SetUserCalMatrix(param, matcal, data2)
             End If
@@ -194,7 +194,7 @@ Partial Public Class Form1
         End If
 
         If param.Recal_Rotation = 4 Then
-            Comm.ReadRegister(param.DevPM, 577, data1)
+            Comm.ReadRegister(param.DevPM, RegUseExtCal, data1)
             ROT_SEL = data1 And 1
             If ROT_SEL = 0 Then
                 Comm.ReadRegister(param.DevPM, 557, data3)
@@ -265,7 +265,7 @@ Partial Public Class Form1
             Else
                 Dim matcal As New DenseMatrix(4)
                 Comm.ReadMatrix(param.DevPM, matcal, 48)
-                Comm.ReadRegister(param.DevPM, 576, data2)
+                Comm.ReadRegister(param.DevPM, RegUserCalFP, data2)
                 matcal = matrot * matcal
                 SetUserCalMatrix(param, matcal, data2)
             End If
@@ -274,7 +274,7 @@ Partial Public Class Form1
         End If
 
         If param.Recal_Rotation = 2 Then
-            Comm.ReadRegister(param.DevPM, 577, data1)
+            Comm.ReadRegister(param.DevPM, RegUseExtCal, data1)
             ROT_SEL = data1 And 1
             If ROT_SEL = 0 Then
                 Comm.ReadRegister(param.DevPM, 557, data3)
@@ -331,7 +331,7 @@ Partial Public Class Form1
             Else
                 Dim matcal As New DenseMatrix(4)
                 Comm.ReadMatrix(param.DevPM, matcal, 48)
-                Comm.ReadRegister(param.DevPM, 576, data2)
+                Comm.ReadRegister(param.DevPM, RegUserCalFP, data2)
                 matcal = matrot * matcal
                 SetUserCalMatrix(param, matcal, data2)
             End If

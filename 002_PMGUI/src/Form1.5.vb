@@ -127,7 +127,7 @@ Partial Public Class Form1
 
     Private Sub fMeasureStokes(ByRef param As WorkParameters, ByRef mSMessLocal As DenseMatrix)
 
-        Comm.WriteRegister(param.DevPM, 513, 15) 'enable accurate power measurement
+        Comm.WriteRegister(param.DevPM, RegATE, 15) 'enable accurate power measurement
         ' The caller's matrix is replaced, with one column per table row. A cancel leaves the
         ' remaining columns at zero.
         mSMessLocal = New DenseMatrix(4, param.DevTest.mVolt.RowCount)
@@ -283,15 +283,15 @@ Partial Public Class Form1
         Select Case param.DevTest.DwellTimeIndex
 
             Case 0
-                Comm.WriteRegister(param.DevPM, 513, 13) 'set measurement frequency: 781kHz
+                Comm.WriteRegister(param.DevPM, RegATE, 13) 'set measurement frequency: 781kHz
             Case 1
-                Comm.WriteRegister(param.DevPM, 513, 10)   'set measurement frequency: 100kHz
+                Comm.WriteRegister(param.DevPM, RegATE, 10)   'set measurement frequency: 100kHz
             Case 2
-                Comm.WriteRegister(param.DevPM, 513, 6)   'set measurement frequency: 12.2kHz
+                Comm.WriteRegister(param.DevPM, RegATE, 6)   'set measurement frequency: 12.2kHz
             Case 3
-                Comm.WriteRegister(param.DevPM, 513, 3)   'set measurement frequency: 1.5kHz
+                Comm.WriteRegister(param.DevPM, RegATE, 3)   'set measurement frequency: 1.5kHz
             Case Else
-                Comm.WriteRegister(param.DevPM, 513, 13)   'set measurement frequency: 781kHz
+                Comm.WriteRegister(param.DevPM, RegATE, 13)   'set measurement frequency: 781kHz
         End Select
 
         'measurement and determining the optimum voltage states a column after the other

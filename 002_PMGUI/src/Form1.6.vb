@@ -13,7 +13,7 @@ Partial Public Class Form1
 
 
     Private Sub sCalibrateVoltage(ByRef param As WorkParameters)
-        Comm.WriteRegister(param.DevPM, 513, 15)
+        Comm.WriteRegister(param.DevPM, RegATE, 15)
         ' Order in which the coils are tuned. Entries are 1-based, so coil n uses register 50 + n
         ' - 1 and column n - 1.
         Dim arrVoltNr As Byte() = New Byte() {7, 8, 9, 10, 5, 6, 11, 12, 3, 4, 13, 14}
@@ -308,7 +308,7 @@ Partial Public Class Form1
         Dim tNumericTrig As Integer = 0         'No evaluation of numerical output
 
         ' With the defaults the control word is 33: start bit 1 plus trigger number 1 times 32.
-        Comm.WriteRegister(param.DevPM, 584, CType(tpol * 64 + tdataTrig * 32 + tNumericTrig * 4 + 1, UInt16))        'Start measurement and  Clear all interrupt register for PM params
+        Comm.WriteRegister(param.DevPM, RegSDRAMTrigger, CType(tpol * 64 + tdataTrig * 32 + tNumericTrig * 4 + 1, UInt16))        'Start measurement and  Clear all interrupt register for PM params
         ' The measurement is started before the controller sends its trigger pulse.
         Thread.Sleep(10)
         Comm.WriteRegister(param.DevEPS, 226, 3)                        'Send tigger pulse 
@@ -508,7 +508,7 @@ Partial Public Class Form1
             ' Frequency is built in steps of 1/10000. Start 191.3, spacing 500 and channel 3 give
             ' (1913000 + 2·500)/10000 = 191.4, and register 581 then gets 19140.
             Dim dblFreq As Double = CInt(Math.Round(param.LU_StartFrequency(LaserIndex) * 10000) + (iChannel - 1) * param.LU_CurrentGridSpacing(LaserIndex)) / 10000
-            Comm.WriteRegister(param.DevPM, 581, CUShort(dblFreq * 100))
+            Comm.WriteRegister(param.DevPM, RegOptFrequency, CUShort(dblFreq * 100))
             ut = Now
             While ut - LU_LastSwitch < TimeSpan.FromMilliseconds(tPause)
                 Application.DoEvents()
@@ -640,7 +640,7 @@ Partial Public Class Form1
                     tCoil = CoilStep(1)
                     tCoilATE = CoilATE(1)
                 End If
-                Comm.WriteRegister(param.DevPM, 513, tCoilATE)         'ATE-Register setzen
+                Comm.WriteRegister(param.DevPM, RegATE, tCoilATE)         'ATE-Register setzen
 
                 Dim StepNr As Integer = 100
 
@@ -683,7 +683,7 @@ Partial Public Class Form1
         End While
 
         ' The ATE register is restored to GUI_ATE even after a cancel.
-        Comm.WriteRegister(param.DevPM, 513, tSingleSopLU)         'ATE-Register setzen
+        Comm.WriteRegister(param.DevPM, RegATE, tSingleSopLU)         'ATE-Register setzen
 
         Ret = 1
 

@@ -171,7 +171,7 @@ Partial Public Class Form1
         Dim DummyUShort As UInt16
 
         Comm.ReadRegister(param.DevPM, RegCurrentPowerInuW, MyState)
-        Comm.ReadRegister(param.DevPM, 513, DummyUShort)
+        Comm.ReadRegister(param.DevPM, RegATE, DummyUShort)
 
         If MyState > 10 Then MsgBox("Please turn off optical power." & Chr(13) & "Press OK to proceed...")
 
@@ -179,7 +179,7 @@ Partial Public Class Form1
 
         Thread.Sleep(10)
 
-        Comm.WriteRegister(param.DevPM, 513, 23)
+        Comm.WriteRegister(param.DevPM, RegATE, 23)
 
 
         Dim VerstaerkerStatus As UInt16
@@ -242,7 +242,7 @@ Partial Public Class Form1
         End If
 
 
-        Comm.WriteRegister(param.DevPM, 513, DummyUShort)
+        Comm.WriteRegister(param.DevPM, RegATE, DummyUShort)
 
         MsgBox("New dark current values stored in PM1000 registers." & Chr(13) & "For permanent storage press the button 'Rewrite PM1000 Flash Memory'.")
 
@@ -264,7 +264,7 @@ Partial Public Class Form1
             Dim TextLine As String
 
             Comm.ReadMatrix(param.DevPM, MMinvCur, 48)
-            Comm.ReadRegister(param.DevPM, 576, MMinv_shiftCur)
+            Comm.ReadRegister(param.DevPM, RegUserCalFP, MMinv_shiftCur)
 
             ' Lines end in CR only, which File.ReadAllLines accepts as a line break. The leading
             ' CR gives an empty first line.
@@ -383,7 +383,7 @@ Partial Public Class Form1
                 MsgBox("Error while parsing file.")
             Else
 
-                Dim MMinvAdr As Integer = 560
+                Dim MMinvAdr As Integer = RegUserCalM
                 For j = 0 To 3
                     For i = 0 To 3
                         ' Signed elements are stored with a 32768 offset. Example: -3 becomes
@@ -396,9 +396,9 @@ Partial Public Class Form1
                         Comm.WriteRegister(param.DevPM, adr, Trans)
                     Next
                 Next
-                Comm.WriteRegister(param.DevPM, 576, MMinv_shiftCur)
+                Comm.WriteRegister(param.DevPM, RegUserCalFP, MMinv_shiftCur)
                 ' Written only after the whole matrix and the shift.
-                Comm.WriteRegister(param.DevPM, 577, 1)
+                Comm.WriteRegister(param.DevPM, RegUseExtCal, 1)
             End If
 
         Catch ex As Exception
