@@ -309,9 +309,9 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ReadCurAddr(ByRef param As WorkParameters)
-        Comm.ReadRegister(param.DevPM, CUShort(RegSDRAMCurrAddr), DummyUShort)
+        Comm.ReadRegister(param.DevPM, RegSDRAMCurrAddr, DummyUShort)
         param.PM_CurAddr = DummyUShort
-        Comm.ReadRegister(param.DevPM, CUShort(RegSDRAMCurrAddr + 1), DummyUShort)
+        Comm.ReadRegister(param.DevPM, RegSDRAMCurrAddr + 1, DummyUShort)
         param.PM_CurAddr += CUInt(DummyUShort) << 16
     End Sub
 
