@@ -337,7 +337,7 @@ Partial Public Class Form1
         End If
         If param.DevTest.StopTable Then
             param.DevTest.StopTable = False
-            ' Back to the EPS's own fixed voltages, as the optimization does before it (Form1.6.vb).
+            ' Back to the EPS's own fixed voltages, as the optimization does before it (Form1.EpsTable.vb).
             Comm.WriteRegister(param.DevEPS, 229, 0)
         End If
         If param.DevTest.MeasExtinction Then

@@ -125,7 +125,7 @@ Public Class SphereFR
         Form1.WP.GUI_PowerExtraATE = CUShort(NumericUpDownPowerAveraging.Value)
     End Sub
 
-    ' CheckRecal (Form1.3.vb): 1 turns the SOP onto horizontal, 2 into the linear plane, 3 resets.
+    ' CheckRecal (Form1.RegisterSync.vb): 1 turns the SOP onto horizontal, 2 into the linear plane, 3 resets.
     Private Sub Button_Recal_Horizontal_Click(sender As Object, e As EventArgs) Handles Button_Recal_Horizontal.Click
         Form1.WP.Recal_Rotation = 1
     End Sub

@@ -461,7 +461,7 @@ Partial Public Class Form1
     Public Const tetrahedron As Integer = 4
     Public Const threestate As Integer = 3
 
-    ' EPS dwell times in 40 ns steps (the items of ComboBoxDwellTime, the pulse lengths of Form1.5.vb).
+    ' EPS dwell times in 40 ns steps (the items of ComboBoxDwellTime, the pulse lengths of Form1.MuellerMeasurement.vb).
     Public Const DWELLTIME_983us As Integer = 24576
     Public Const DWELLTIME_102us As Integer = 2560
     Public Const DWELLTIME_10us As Integer = 256
