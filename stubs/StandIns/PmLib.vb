@@ -1,4 +1,4 @@
-' Stand-in for the maker's native PmLib (of which 001_part/src/Module1.cs is the managed start-up).
+' Stand-in for the maker's native PmLib (of which Module1.cs is the managed start-up).
 ' The native library is not to be had: this stand-in reports its own version only.
 Public Class PmLib
 
