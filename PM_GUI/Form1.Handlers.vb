@@ -707,7 +707,7 @@ Partial Public Class Form1
         WP.DevTest.ExtinctionATE2 = 19
 
         WP.DevTest.ExtinctionStep1 = 200
-        WP.DevTest.ExtinctionStep1 = 50
+        WP.DevTest.ExtinctionStep2 = 50
 
         ' Controls are locked before the measurement request is raised.
         PanelControls.Enabled = False
