@@ -106,13 +106,14 @@ Partial Public Class Form1
         ' any locale.
         Dim s() As String = Split(Replace(Replace(Replace(ComboBox_Reference_SOP.Text, ",", DSep), ".", DSep), " ", ""), ";")
 
-        If s.Length <> 3 Then
+        ' All three parts are parsed before any is stored, so a part that is not a number leaves
+        ' the reference as it was.
+        Dim v(2) As Single
+        If s.Length <> 3 OrElse Not (Single.TryParse(s(0), v(0)) And Single.TryParse(s(1), v(1)) And Single.TryParse(s(2), v(2))) Then
             MsgBox("Please insert SOP in Format '0.00; 0.00; 0.00' or select from list.")
         Else
             For i As Integer = 0 To 2
-                ' Convert.ToSingle throws on a part that is not a number, and the components
-                ' before it are already stored by then.
-                WP.PM_SOPTrigger_SOPReference(i) = Convert.ToSingle(s(i))
+                WP.PM_SOPTrigger_SOPReference(i) = v(i)
             Next
             Dim SOP_Betrag As Single = Math.Sqrt(WP.PM_SOPTrigger_SOPReference(0) ^ 2 + WP.PM_SOPTrigger_SOPReference(1) ^ 2 + WP.PM_SOPTrigger_SOPReference(2) ^ 2)
             ' Scales the vector to unit length, so 1;1;0 becomes 0.707;0.707;0. An all-zero entry

@@ -74,6 +74,12 @@ Public Class SyncDeviceTests
                    Pm.WaitForWrite(600, 58982)
                    Ui.Click(form.Button_Set_Opposite_SOP)
                    Ui.WaitFor(Function() form.Label_ReferenceSOP.Text = "[-0.60; -0.80; 0.00]", "the opposite SOP label")
+                   ' A typed reference with a part that is not a number is refused whole.
+                   Ui.MessageBoxes.Clear()
+                   form.ComboBox_Reference_SOP.Text = "1; x; 0"
+                   Ui.Click(form.Button_Set_Reference_SOP)
+                   Assert.Equal(1, Ui.MessageBoxes.Count)
+                   Assert.Equal(-0.6F, form.WP.PM_SOPTrigger_SOPReference(0), 2)
                    Ui.Click(form.Button_Set_Current_Pow)
                    Ui.WaitFor(Function() form.NumBox_PowTarget.Value = 12, "the power target")
                    Pm.WaitForWrite(597, 12)
