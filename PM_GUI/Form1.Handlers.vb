@@ -629,10 +629,14 @@ Partial Public Class Form1
     Private Sub EPS_Connect()
         If WP.DevEPS.IsConnectedByTCP Or WP.DevEPS.IsConnectedByUDP Or WP.DevEPS.IsConnectedByUSB2 Or WP.DevEPS.IsConnectedByUSB3 Then
             ' A shared descriptor means the EPS is using the PM's link. Only the EPS's own flags
-            ' are cleared, so the PM connection is not closed.
+            ' and its copy of the PM's socket are cleared, so the PM connection is not closed,
+            ' neither now nor by the EPS's next connect.
             If WP.DevEPS.LastDeviceDescr = WP.DevPM.LastDeviceDescr Then
                 WP.DevEPS.IsConnectedByUSB2 = False
                 WP.DevEPS.IsConnectedByUSB3 = False
+                WP.DevEPS.IsConnectedByTCP = False
+                WP.DevEPS.IsConnectedByUDP = False
+                WP.DevEPS.TcpDev = Nothing
                 WP.DevEPS.LastDeviceDescr = ""
                 WP.DevEPS.Disconnect_Finished = True
             Else

@@ -41,6 +41,27 @@ Public Class MeasurementTests
     End Sub
 
     <Fact>
+    Public Sub InternalScramblerIsDetachedWithoutClosingThePmLink()
+        Ui.Run(Sub()
+                   Dim form = Pm.Form
+                   For i As Integer = 1 To 2
+                       form.ComboBox_EPS_List.Text = "Internal scrambler card"
+                       Ui.Click(form.Button_EPS_Connect)
+                       Ui.WaitFor(Function() form.Button_EPS_Connect.Text = "Disconnect", "the internal scrambler")
+                       Ui.Click(form.Button_EPS_Connect)
+                       Ui.WaitFor(Function() form.Button_EPS_Connect.Text = "USB/LAN Connect", "the detach")
+                   Next
+               End Sub)
+        ' A scrambler on the network then gets a link of its own, and the PM's link goes on.
+        WithEps(Pm, Sub(form, eps)
+                       form.NumBox_ATE.Value = 9
+                       Pm.WaitForWrite(513, 9)
+                       form.NumBox_ATE.Value = 8
+                       Pm.WaitForWrite(513, 8)
+                   End Sub)
+    End Sub
+
+    <Fact>
     Public Sub MuellerMatrixOfAnIdenticalDutIsTheIdentity()
         WithEps(Pm, Sub(form, eps)
                        ' The device ends each table measurement at once (584 bit 0 clear).
